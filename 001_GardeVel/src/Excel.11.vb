@@ -40,6 +40,7 @@ Partial Public Class Excel
             objRange = objSheet.UsedRange.Find(strTextToFind, MatchCase:=blnCaseSensitive, LookIn:=intCellData, LookAt:=intCellPart)
             If objRange Is Nothing = False Then
                 strCellAddress = objRange.Address
+                Dim strFirstAddress As String = strCellAddress
                 Select Case intCellData
                     Case CellDataType.xloFormulas
                         If blnReplaceAll Then
@@ -108,7 +109,7 @@ Partial Public Class Excel
                     ' including the last, is marked.
                     objRange.Interior.Pattern = intPattern
                     objRange = objSheet.UsedRange.FindNext(objRange)
-                    If objRange Is Nothing Then Exit Do
+                    If objRange Is Nothing OrElse objRange.Address = strFirstAddress Then Exit Do
                     strCellAddress = objRange.Address
                     Select Case intCellData
                         Case CellDataType.xloFormulas

@@ -84,6 +84,7 @@ Partial Public Class Excel
 		objRange = rng.Find(strTextToFind, MatchCase:=blnCaseSensitive, LookIn:=intCellData, LookAt:=intCellPart)
 		If Not objRange Is Nothing Then
 			strAddress = objRange.Address
+			Dim strFirstAddress As String = strAddress
 			If blnClearFormulas Then
 				objWorksheet.range(strAddress).ClearContents()
 			End If
@@ -100,11 +101,11 @@ Partial Public Class Excel
 			End If
 
 			intCount = intCount + 1
-			' The loop stops only when FindNext returns Nothing, so each handled cell has to stop
-			' matching the search.
+			' The loop stops when FindNext returns Nothing or comes back to the first match,
+			' so a cell that still matches is not handled twice.
 			Do
 				objRange = rng.FindNext(objRange)
-				If objRange Is Nothing Then Exit Do
+				If objRange Is Nothing OrElse objRange.Address = strFirstAddress Then Exit Do
 				strAddress = objRange.Address
 				If blnClearFormulas Then
 					objWorksheet.range(strAddress).ClearContents()
@@ -193,7 +194,7 @@ FindInWorksheetAndDeleteErr:
 		' The range is copied and pasted back onto itself.
 		rng = objWorksheet.range(strRange)
 		rng.Copy()
-		rng.PasteSpecial(Paste:=-4123)
+		rng.PasteSpecial(Paste:=-4163)
 
 		ForceValues = 1
 		Exit Function
@@ -227,7 +228,7 @@ ForceValuesErr:
 		If blnTopToBottom Then
 			For intCount = intStartRow To MAX_ROWS
 				rng = objWorksheet.Cells(intCount, intStartCol)
-				If rng.Value = "" Then
+				If CStr(rng.Value) = "" Then
 					GetNextEmptyCell = GetRange(intCount, intStartCol, 0, 0)
 					intRow = intCount
 					intCol = intStartCol
@@ -237,7 +238,7 @@ ForceValuesErr:
 		Else
 			For intCount = intStartCol To 256
 				rng = objWorksheet.Cells(intStartRow, intCount)
-				If rng.Value = "" Then
+				If CStr(rng.Value) = "" Then
 					GetNextEmptyCell = GetRange(intStartRow, intCount, 0, 0)
 					intRow = intStartRow
 					intCol = intCount
@@ -471,7 +472,7 @@ ForceValuesErr:
 					' for 1 to 6 this is Int(6*Rnd + 1).
 					dblNum = Int((dblEndNumber - dblStartNumber + 1) * Rnd + dblStartNumber)
 				Else
-					dblNum = ((dblEndNumber - dblStartNumber + 1) * Rnd + dblStartNumber)
+					dblNum = ((dblEndNumber - dblStartNumber) * Rnd + dblStartNumber)
 				End If
 				dblNums(intCount, intCount2) = dblNum
 			Next

@@ -107,9 +107,9 @@ Partial Public Class Excel
             intStartColumn = objRange.Columns(1).column
             intEndColumn = intStartColumn + objRange.Columns.Count - 1
 
-            ' Starting the counter at intSkipRows makes the first row pass the Mod test, so the
-            ' first row is shaded. With intSkipRows 2, rows 1, 3, 5 of the range are shaded.
-            intRowCounter = intSkipRows
+            ' Starting the counter at 0 shades the first row, then every (intSkipRows + 2)th row as
+            ' in the conditional case. With intSkipRows 0, rows 1, 3, 5 of the range are shaded.
+            intRowCounter = 0
 
             'Remove preexisting shading
             If blnKeepShading = False Then
@@ -118,7 +118,7 @@ Partial Public Class Excel
             End If
 
             For intRow = intStartRow To intEndRow
-                If intRowCounter Mod intSkipRows = 0 Then
+                If intRowCounter Mod (intSkipRows + 2) = 0 Then
                     objCrntRange = objWorksheet.range(objWorksheet.Cells(intRow, intStartColumn), _
                                                       objWorksheet.Cells(intRow, intEndColumn))
 

@@ -5,15 +5,6 @@ Option Compare Text
 #End If
 Partial Public Class Excel
 
-    Private objExcel As Object
-    Private objWorkbook As Object
-    Private objWorksheet As Object
-    Private objRange As Object
-
-    'Text Import
-    Private URL As String
-
-
 
     'Text To Columns
     Function TextToColumns(ByVal strRange As String, ByVal strCell As String, Optional ByVal strDelimiter As String = ",") As Short

@@ -85,9 +85,7 @@ Partial Public Class Excel
                     If blnReplaceAll Then
                         objWorksheet.range(strTmp).Formula = strReplaceWithText
                     Else
-                        ' Replace is called without a compare argument, so it matches
-                        ' case-sensitively whatever blnCaseSensitive says.
-                        objWorksheet.range(strTmp).Formula = Replace(objWorksheet.range(strTmp).Formula, strTextToFind, strReplaceWithText)
+                        objWorksheet.range(strTmp).Formula = Replace(objWorksheet.range(strTmp).Formula, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                     End If
                 Case CellDataType.xloValues
                     If blnReplaceAll Then
@@ -157,13 +155,15 @@ Partial Public Class Excel
             End If
             iRows += 1
 
-            ' FindNext wraps round the used range, so this loop stops only when no cell matches
-            ' any more. Each cell found has already had its text replaced, and its highlight is
+            ' FindNext wraps round the used range, so this loop stops back at the first match or
+            ' when none is left. Each cell found has already had its text replaced, and its highlight is
             ' set on the next pass.
+            Dim strFirstAddress As String = strTmp
             While Not objRange Is Nothing
 
                 objRange.Interior.Pattern = intPattern
                 objRange = objUsedRange.FindNext(objRange)
+                If Not objRange Is Nothing AndAlso objRange.Address = strFirstAddress Then objRange = Nothing
 
                 If Not objRange Is Nothing Then
                     strTmp = objRange.Address 'x17May14 vb added tmp

@@ -30,11 +30,11 @@ Partial Public Class Excel
             If Err.Number Then SortRange = -2 : Exit Function
         End With
 
-        If (objField2 = Nothing) Then
+        If (objField2 Is Nothing) Then
             ' Key2 is used only when objField2 is set, and Key3 only when both objField2 and
             ' objField3 are set.
             objWorksheet.Range(strRange).Sort(Key1:=objField1, Order1:=intSortOrder1 + 1)
-        ElseIf (objField3 = Nothing) Then
+        ElseIf (objField3 Is Nothing) Then
             objWorksheet.Range(strRange).Sort(Key1:=objField1, Order1:=intSortOrder1 + 1, Key2:=objField2, Order2:=intSortOrder2 + 1)
         Else
             objWorksheet.Range(strRange).Sort(Key1:=objField1, Order1:=intSortOrder1 + 1, Key2:=objField2, Order2:=intSortOrder2 + 1, Key3:=objField3, Order3:=intSortOrder3 + 1)

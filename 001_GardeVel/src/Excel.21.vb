@@ -52,7 +52,7 @@ Partial Public Class Excel
         For intRow = intStartRow + 1 To MAX_ROWS
             ' A blank group cell ends the data, so the last group is flushed here before leaving
             ' the loop.
-            If objWorksheet.Cells(intRow, intGroupCol).Value = "" Then
+            If CStr(objWorksheet.Cells(intRow, intGroupCol).Value) = "" Then
                 strCell = GetRange(intStart, intMaxCol, 0, 0)  'Highlight last value
                 intRet = SetPattern(strCell, intPattern)
                 ' A colour of 0 or less leaves the font or fill colour alone; the pattern is

@@ -88,7 +88,7 @@ Partial Public Class Excel
         ' sngAverage holds a running sum, not an average, and is divided by intCount only when
         ' written. Values 2, 4 and 6 give 12 / 3 = 4.
         sngAverage = objWorksheet.Cells(intStartRow, intAvgCol).Value
-        strText = objWorksheet.Cells(intStartRow, intGroupCol).Value
+        strText = objWorksheet.Cells(intStartRow, intGroupCol).Text
 
         'Get the range of where the samples begin
         strAvgStartRange = GetRange(intStartRow, intAvgCol, 0, 0)

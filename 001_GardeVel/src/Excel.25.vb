@@ -106,7 +106,7 @@ Partial Public Class Excel
 
                 If blnSpaced = True Then intSearchIndex += 1
                 If blnStopAtEmptyCell = True Then 'check if next cell contains data
-                    If objWorksheet.Cells(intSearchIndex + 1, intCol).Text = "" Then Exit For
+                    If objWorksheet.Cells(intSearchIndex + 1, intCol).Text = "" Then intSearchIndex += IIf(blnSpaced, 0, 1) : Exit For
                 End If
                 ' Reset to 0 because the next row, the new group's first, raises it back to 1.
                 ' Example: rows 5-7 filled and row 8 blank gives 3 (or =COUNT over rows 5-7) in
@@ -213,7 +213,7 @@ CountsError:
         'Separate the declaration
         Dim Storage As Integer
         Dim CountEndCell As String
-        strGroupCellRange = objWorksheet.Cells(intStartRow, intGroupCol).Value
+        strGroupCellRange = objWorksheet.Cells(intStartRow, intGroupCol).Text
         strBeginCellRange = GetRange(intStartRow, intCountCol, 0, 0)
         strBeginCellTotalRange = GetRange(intStartRow, intCountCol, 0, 0)
 

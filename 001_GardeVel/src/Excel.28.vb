@@ -63,7 +63,7 @@ err_Renamed:
 
 		Dim blnRtn As Boolean
 		Dim intAddedRows As Integer ' keep track of how many rows added to array
-		Dim intFoundMarkers As Integer ' keep track of grouping rows
+		Dim intFoundMarkers As Integer = 1 ' keep track of grouping rows
 		Dim intRow As Integer ' keep track of current row
 
 		On Error Resume Next
@@ -142,6 +142,7 @@ err_Renamed:
 				If blnStopAtEmptyCell Then
 					' Ends when the row after the written result is also empty.
 					If objWorksheet.Cells(intRow + 1, intCol).Text = "" Then
+						If Not blnSpaced Then intRow = intRow + 1
 						Exit For
 					End If
 				End If

@@ -79,7 +79,7 @@ Partial Public Class Excel
             sngTotalMax = sngCurrentMax
         End If
 
-        strLastTitle = objWorksheet.Cells(intStartRow, intGroupCol).Value
+        strLastTitle = objWorksheet.Cells(intStartRow, intGroupCol).Text
 
         ' get ranges in case using formulae
         strMaxAddress = GetRange(intStartRow, intMaxCol, 0, 0)

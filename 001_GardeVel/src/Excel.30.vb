@@ -37,7 +37,7 @@ Partial Public Class Excel
         Dim strRangeEnd As String
         Dim blnCells As Boolean
         Dim intCount As Integer
-        Dim intGroupIter As Integer
+        Dim intGroupIter As Integer = 1
 
         ' Errors are ignored here so that a failed Activate can be caught through Err.Number
         ' below.
@@ -149,6 +149,7 @@ Partial Public Class Excel
 
                 ' If the Empty flag is set then check for an empty cell and exit out.
                 If blnStopAtEmptyCell AndAlso objWorksheet.Cells(intRow + 1, intCol).Text = "" Then
+                    If Not blnSpaced Then intRow = intRow + 1
                     Exit For
                 End If
 

@@ -76,7 +76,7 @@ Partial Public Class Excel
 		' Get initial min value and total value and current group name:
 		dblMinValue = objWorksheet.Cells(intStartRow, intMinCol).Value
 		If (blnIncludeTotal) Then dblTotal = dblMinValue
-		strGroup = objWorksheet.Cells(intStartRow, intGroupCol).Value
+		strGroup = objWorksheet.Cells(intStartRow, intGroupCol).Text
 		strGroupRange = GetRange(intStartRow, intMinCol, 0, 0)
 		strTotalRange = GetRange(intStartRow, intMinCol, 0, 0)
 		

@@ -28,7 +28,7 @@ Partial Public Class Excel
         Dim intLoop As Integer
         Dim blnArray As Boolean
         Dim intCurr As Integer
-        Dim intRowCount As Integer
+        Dim intRowCount As Integer = 1
 
         ' Resume Next lets the Activate failure be read from Err.Number and turned into -2 instead
         ' of jumping to the handler.
@@ -179,7 +179,7 @@ ERR_InsertStandardDeviations:
             blnArray = True
         End If
 
-        strFirst = objWorksheet.Cells(intStartRow, intGroupCol).Value
+        strFirst = objWorksheet.Cells(intStartRow, intGroupCol).Text
         strTemp = GetRange(intStartRow, intStdDevCol, 0, 0)
         strTotal = GetRange(intStartRow, intStdDevCol, 0, 0)
 

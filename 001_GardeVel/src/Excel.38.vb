@@ -2,8 +2,6 @@ Option Compare Text
 
 Partial Public Class Excel
 
-    ' Constants
-    Private Const MAX_ROWS As Int32 = 65536
 
     Public Function ListViewToArray(ByVal lv As Object, _
                                 ByRef objArray As Object, _

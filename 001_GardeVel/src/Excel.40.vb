@@ -429,24 +429,13 @@ PS_err:
 			intRow = intRow + 1
 		End If
 		
-		Dim ms As System.Windows.Forms.TreeNode
-		If n.GetNodeCount(False) = 0 Then
-			' Last node -- there are no children
-			ms = n
-			' Only the last leaf among its siblings moves the indent back one column.
-			ms = ms.NextNode
-			If ms Is Nothing Then
-				' Last node in group of sibling nodes
-				intIndentLevel = intIndentLevel - 1
-			End If
-		Else
-			' Node has children, increment column position
-			intIndentLevel = intIndentLevel + 1
-		End If
+		' Children are written one column right of their parent.
+		intIndentLevel = intIndentLevel + 1
 		Dim tvNode As System.Windows.Forms.TreeNode
 		For	Each tvNode In n.Nodes
 			PrintRecursive(tvNode, intRow, intCol, b)
 		Next tvNode
+		intIndentLevel = intIndentLevel - 1
 		
 	End Sub
 	Public Function TreeViewToTwoDArray(ByVal tv As Object, ByRef objArray As Object, Optional ByVal blnSuppressRows As Boolean = False) As Short

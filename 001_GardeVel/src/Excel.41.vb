@@ -29,7 +29,6 @@ Partial Public Class Excel
 
 		'X axis
 		Dim i As Short
-		Dim eno As System.Windows.Forms.TreeNode
 		Dim chno As System.Windows.Forms.TreeNode
 
 		On Error Resume Next
@@ -47,20 +46,14 @@ Partial Public Class Excel
 			lRow = lRow + 1
 		End If
 
-		' A parent indents its children by one column. A leaf that is the last of its siblings
-		' steps the indent back by one.
-		If n.GetNodeCount(False) = 0 Then
-			eno = n
-			eno = eno.NextNode
-			If eno Is Nothing Then intIndentLevel = intIndentLevel - 1
-		Else
-			intIndentLevel = intIndentLevel + 1
-		End If
+		' Children are written one column right of their parent.
+		intIndentLevel = intIndentLevel + 1
 
 		'Loop through for child nodes
 		For Each chno In n.Nodes
 			PrintRecursive2(chno, arr, b)
 		Next
+		intIndentLevel = intIndentLevel - 1
 
 	End Sub
 

@@ -23,6 +23,7 @@ Partial Public Class Excel
         objWorkbook.Activate()
         If Err.Number Then Return -2
         If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then Return -3
+        Dim intFirstRow As Integer = intRow
 
         Dim intLastCol As Integer
         intLastCol = objDataReader.FieldCount() - 1
@@ -79,7 +80,7 @@ Partial Public Class Excel
         End While
 
         'Set the m_ values so something reasonable occurs in current row/column readings on exit
-        m_lngRows = intRow - 1
+        m_lngRows = intRow - intFirstRow
 
         Return 1
 

@@ -51,7 +51,7 @@ Partial Public Class Excel
 
         Dim dblTotal As Double
         Dim dblValue As Double, strCellRange As String, strEndRange As String, strText As String, blnGetList As Boolean
-        Dim lngIndex As Integer, lngRows As Integer, lngRowOffset As Integer
+        Dim lngIndex As Integer, lngRows As Integer, lngRowOffset As Integer = 1
 
         'If no excel process is running, return an error.
         If Not IsExcelUp() Then InsertSums = -1 : Exit Function

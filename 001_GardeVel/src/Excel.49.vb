@@ -79,7 +79,7 @@ Partial Public Class Excel
 
         'Get first group name/sum value
         dblCurSum = objWorksheet.Cells(intStartRow, intSumCol).Value
-        strCurGroup = objWorksheet.Cells(intStartRow, intGroupCol).Value
+        strCurGroup = objWorksheet.Cells(intStartRow, intGroupCol).Text
         If blnIncludeTotal Then
             ' The loop starts at intStartRow + 1, so the first row's value has to seed the grand
             ' total here.

@@ -57,8 +57,8 @@ Partial Public Class Excel
                     ' makes it active.
                     objWb.Worksheets.Add()
                 Case InsertType.xloAfter
-                    objWb.Worksheets.Add.Move( _
-                        After:=objWb.Worksheets(objWb.ActiveSheet.index))
+                    objWb.Worksheets.Add( _
+                        After:=objWb.ActiveSheet)
                 Case InsertType.xloEnd
                     objWb.Worksheets.Add.Move( _
                         After:=objWb.Worksheets(objWb.Worksheets.Count))
@@ -73,8 +73,8 @@ Partial Public Class Excel
                 Case InsertType.xloBefore
                     objWorkbook.Worksheets.Add()
                 Case InsertType.xloAfter
-                    objWorkbook.Worksheets.Add.Move( _
-                        After:=objWorkbook.Worksheets(objWorkbook.ActiveSheet.index))
+                    objWorkbook.Worksheets.Add( _
+                        After:=objWorkbook.ActiveSheet)
                 Case InsertType.xloEnd
                     objWorkbook.Worksheets.Add.Move( _
                         After:=objWorkbook.Worksheets(objWorkbook.Worksheets.Count))

@@ -33,7 +33,7 @@ Partial Public Class Excel
 				RunFunction = objExcel.Asinh(objValue)
 
 			Case FunctionType.xloATAN
-				RunFunction = objExcel.Atan2(objValue, dblNumber)
+				RunFunction = Math.Atan(objValue)
 
 			Case FunctionType.xloATANH
 				RunFunction = objExcel.Atanh(objValue)
@@ -45,6 +45,7 @@ Partial Public Class Excel
 				RunFunction = objExcel.Cosh(objValue)
 
 			Case FunctionType.xloDAY
+				RunFunction = DateAndTime.Day(objValue)
 
 			Case FunctionType.xloDEGREES
 				RunFunction = objExcel.Degrees(objValue)

@@ -143,7 +143,7 @@ ErrHandler:
                     With objWorksheet.Outline
                         .AutomaticStyles = False
                         .SummaryRow = 1
-                        .SummaryColumn = -4142
+                        .SummaryColumn = -4152
                     End With
                     objWorksheet.range(strStartRange & ":" & strEndRange).Rows.Group()
                     ' Step past the blank row, then skip any further blanks; the next filled row

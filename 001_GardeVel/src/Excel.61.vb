@@ -149,9 +149,6 @@ Partial Public Class Excel
 
 Error_Renamed:
         CreateQueryTableFromXLS = -3
-        ' Resume Next carries on at the statement after the one that failed, so the remaining
-        ' properties and the refresh are still attempted.
-        Resume Next
 
 End Function
 

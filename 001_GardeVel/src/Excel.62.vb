@@ -30,7 +30,7 @@ Partial Public Class Excel
 
         On Error GoTo ReturnOne
 
-        Dim sBuff() As String
+        Dim sBuff As Object
         Dim intResult As Short
 
         ' Reads a single column downward from the start cell into sBuff.

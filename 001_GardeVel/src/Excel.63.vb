@@ -41,7 +41,7 @@ Partial Public Class Excel
                 .location(intLocationType, objWorksheet.Name)
             Else
                 .location(intLocationType)
-                If appChart = Nothing Then .Name = appChart
+                If appChart Is Nothing Then .Name = appChart
             End If
         End With
         On Error GoTo Error_label
@@ -51,7 +51,7 @@ Partial Public Class Excel
             ' When "chart " is absent, InStr gives 0 and Mid$ raises an error, which returns
             ' -3.
             strTemp = VB.Mid$(strTemp, InStr(1, strTemp, "chart ", vbTextCompare))
-            If appChart = Nothing Then
+            If appChart Is Nothing Then
                 appChart.Shapes(strTemp).Copy()
                 appChart.Shapes(strTemp).Delete()
                 objWorksheet = objWorkbook.Sheets(appChart)

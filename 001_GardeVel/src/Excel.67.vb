@@ -45,7 +45,7 @@ Partial Public Class Excel
         For intRow = intStartRow + 1 To intEndRow
             ' Option Compare Text makes this match case-insensitive, so values differing only in
             ' case are cleared as duplicates.
-            If objWorksheet.Cells(intRow, intCol).Value = strFirstValue Then
+            If CStr(objWorksheet.Cells(intRow, intCol).Value) = strFirstValue Then
 
                 ' Delete duplicates of the first value.
                 objWorksheet.Cells(intRow, intCol).Value = ""
@@ -59,7 +59,7 @@ Partial Public Class Excel
                 End If
 
                 ' Have we found a new group, that is a different value?
-                If objWorksheet.Cells(intRow, intCol).Value <> strFirstValue Then
+                If CStr(objWorksheet.Cells(intRow, intCol).Value) <> strFirstValue Then
 
                     ' Memorize a new first value.
                     strFirstValue = objWorksheet.Cells(intRow, intCol).Value
@@ -92,7 +92,7 @@ Partial Public Class Excel
                 End If
 
                 ' Have we found a new group, that is a different value?
-                If objWorksheet.Cells(intRow, intCol).Value <> strFirstValue Then
+                If CStr(objWorksheet.Cells(intRow, intCol).Value) <> strFirstValue Then
 
                     ' Memorize a new first value.
                     If blnKeepTrackOfRows Then

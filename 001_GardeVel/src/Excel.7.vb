@@ -164,12 +164,20 @@ Partial Public Class Excel
 
                 Select Case intDirection
                     Case DirectionType.xloDown
+                        m_lngCols = 1
+                        m_lngRows = m_lngRows + 1
                         intRow = intRow + 1
                     Case DirectionType.xloRight
+                        m_lngRows = 1
+                        m_lngCols = m_lngCols + 1
                         intCol = intCol + 1
                     Case DirectionType.xloUp
+                        m_lngCols = 1
+                        m_lngRows = m_lngRows + 1
                         intRow = intRow - 1
                     Case DirectionType.xloLeft
+                        m_lngRows = 1
+                        m_lngCols = m_lngCols + 1
                         intCol = intCol - 1
                 End Select
             Next

@@ -49,6 +49,7 @@ Partial Public Class Excel
         If objRange Is Nothing Then GoTo FinishNoCopy
 
         strAddress = objRange.Address
+        Dim strFirstAddress As String = strAddress
 
         Select Case intCellData
             Case CellDataType.xloFormulas
@@ -144,8 +145,8 @@ LoopToFindNext:
         End With
         objRange = ObjFind.FindNext(objRange)
 
-        ' The loop ends only when FindNext returns Nothing.
-        If objRange Is Nothing Then GoTo FinishNoCopy
+        ' The loop ends when FindNext returns Nothing or wraps back to the first match.
+        If objRange Is Nothing OrElse objRange.Address = strFirstAddress Then GoTo FinishNoCopy
 
         strAddress = objRange.Address
 

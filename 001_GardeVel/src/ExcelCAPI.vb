@@ -51,7 +51,7 @@ Partial Public Class Excel
                 ' Blank cells keep the current run value, so A, blank, A clears the third cell.
                 ' Example: A,A,B,B,A clears columns 2 and 4 and returns 2.
                 If CStr(objWorksheet.Cells(intRow, icntr).Value) <> "" Then
-                    If objWorksheet.Cells(intRow, icntr).Value <> strFirstColVal Then
+                    If CStr(objWorksheet.Cells(intRow, icntr).Value) <> strFirstColVal Then
                         strFirstColVal = objWorksheet.Cells(intRow, icntr).Value
                     End If
                 End If

@@ -115,7 +115,7 @@ Partial Public Class Excel
 				If blnStopAtEmptyCell Then
 					'UPGRADE_WARNING: Couldn't resolve default property of object objWorksheet.Cells(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					'UPGRADE_WARNING: Couldn't resolve default property of object objWorksheet.Cells().Text. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-					If objWorksheet.Cells(lngRow + 1, intCol).Text = "" Then Exit For
+					If objWorksheet.Cells(lngRow + 1, intCol).Text = "" Then lngRow = lngRow + IIf(blnSpaced, 0, 1) : Exit For
 				End If
 				' This is reset to 0, not 1, because the Else branch counts the first row of the
 				' next block when the loop reaches it.

@@ -153,6 +153,7 @@ Partial Public Class Excel
                     ' workbook's Path and Name.
                     sFolder = LCase(Left(strWorkbook, InStrRev(strWorkbook, "\") - 1))
                     sFile = LCase(Mid(strWorkbook, InStrRev(strWorkbook, "\") + 1))
+                    Err.Clear()
 
                     'check if it's already in memory, if so, just activate it
                     For i = 1 To objExcel.Workbooks.Count
