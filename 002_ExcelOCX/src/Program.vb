@@ -13,6 +13,7 @@ Module Module1
 
         Dim oForm As frmMain
 
+        If Command() <> "" Then AppPath = Command()
         oForm = New frmMain
         oForm.ShowDialog()
         oExcel = Nothing

@@ -161,10 +161,9 @@ Public Class frmDataReader
         rs = Nothing
         cn = Nothing
         GC.Collect()
-        ' A return code of 1 is taken as success. Windows file names ignore case, so "Authors.txt"
-        ' opens the file just written as "authors.txt".
+        ' A return code of 1 is taken as success.
         If i = 1 Then
-            Shell("notepad.exe " & AppPath & "\Authors.txt", AppWinStyle.NormalFocus)
+            Shell("notepad.exe """ & AppPath & "\authors.txt""", AppWinStyle.NormalFocus)
         End If
     End Sub
 
@@ -324,7 +323,7 @@ Public Class frmDataReader
                 ' replacing that file.
                 i = oExcel.DataTableToTextFile(TableName, AppPath & "\authors.txt", True, ",", True)
                 If i = 1 Then
-                    Shell("notepad.exe " & AppPath & "\Authors.txt", AppWinStyle.NormalFocus)
+                    Shell("notepad.exe """ & AppPath & "\authors.txt""", AppWinStyle.NormalFocus)
                 End If
             Catch ex As Exception
                 MsgBox(ex.Message)
@@ -364,7 +363,7 @@ Public Class frmDataReader
                 startTime = Now()
                 i = oExcel.DataSetToXMLFile(dataSet, AppPath & "\file.xml", True)
                 If i = 1 Then
-                    Shell("notepad.exe " & AppPath & "\file.xml", AppWinStyle.NormalFocus)
+                    Shell("notepad.exe """ & AppPath & "\file.xml""", AppWinStyle.NormalFocus)
                 End If
             Catch ex As Exception
                 MsgBox(ex.Message)

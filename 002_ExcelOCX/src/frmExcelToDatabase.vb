@@ -286,7 +286,7 @@ Partial Public Class frmExcelToDatabase
         If i = 1 Then
             ' With Wait set to False, Shell returns at once and the form stays responsive while
             ' Notepad runs.
-            Shell("notepad.exe " & AppPath & "\file.xml", AppWinStyle.NormalFocus, False, -1)
+            Shell("notepad.exe """ & AppPath & "\file.xml""", AppWinStyle.NormalFocus, False, -1)
         End If
     End Sub
 

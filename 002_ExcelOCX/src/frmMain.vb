@@ -127,7 +127,7 @@ Public Class frmMain
         i = oExcel.CreateWorkbook(sFile, "opensezme", "opensezme")
         If i = 1 Then
             i = oExcel.OpenWorkbook(Me, sFile, 2, False, "opensezme", "opensezme")
-            i = oExcel.SingleLineTextToExcel("Hello World!")
+            i = oExcel.SingleLineTextToExcel("Hello World!", 1, GardeVel.Excel.ColType.central_col)
             i = oExcel.SaveWorkbook()
         Else
             MsgBox("Unable to create Excel workbook file '" & sFile & "'.")
@@ -189,7 +189,7 @@ Public Class frmMain
         ' carries the balance forward, giving C7 = 11000, D7 = 1100 and E7 = 12100.
         vData(1, 3) = "=+C7*B$2" 'cell D7
         vData(1, 4) = "=+C7+D7" 'cell E7
-        i = oExcel.TwoDArrayToExcel(vData, 6)
+        i = oExcel.TwoDArrayToExcel(vData, 6, GardeVel.Excel.ColType.central_col)
         ' This extends row 7's relative formulas down to row 50. Column A then runs from 2002 to
         ' 2046, and the age in B runs from 21 to 65.
         i = oExcel.CopyRange("A7:E7", "A8:A50", , , False, False)
@@ -242,7 +242,7 @@ Public Class frmMain
             MsgBox("Unable to create pivot table.", MsgBoxStyle.SystemModal, "Pivot Table")
         End If
 
-        oExcel.CloseExcel()
+        oExcel.CloseExcel(False)
     End Sub
 
     Private Sub Button17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button17.Click
@@ -269,7 +269,7 @@ Public Class frmMain
         Else
             MsgBox("Unable to create pivot table.", MsgBoxStyle.SystemModal, "Pivot Table")
         End If
-        oExcel.CloseExcel()
+        oExcel.CloseExcel(False)
     End Sub
 
     Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button18.Click
@@ -277,7 +277,7 @@ Public Class frmMain
         Dim adoConn As New ADODB.Connection, adoRs As ADODB.Recordset
         Dim vCols(2)
         Dim vData(3, 2)
-        Dim vTemp()
+        Dim vTemp As Object
         Dim sAns As String
 
         'first, get some data from a database
@@ -331,7 +331,7 @@ Public Class frmMain
 
         'or, we could write text from an Excel workbook:
         i = oExcel.OpenWorkbook(Me, AppPath & "\sample2.xls", "Sheet1")
-        i = oExcel.ExcelToTwoDArray(vTemp, 12, GardeVel.Excel.ColType.values3_col, 18, GardeVel.Excel.ColType.values_col, False, , )
+        i = oExcel.ExcelToTwoDArray(vTemp, 12, GardeVel.Excel.ColType.values_col, 18, GardeVel.Excel.ColType.values3_col, False, , )
         ' The workbook is closed without saving as soon as vTemp holds the range.
         oExcel.CloseExcel(False)
         i = oExcel.TextToWord("This table was created from an Excel workbook.", AppPath & "\test.doc", False, False, True, "Arial", 12, 15)
@@ -411,7 +411,7 @@ Public Class frmMain
         iRet = oExcel.SetCalculation(GardeVel.Excel.CalcType.xlCalculationManual)
         ' Row 1 gets the field names and the data starts in row 2. That is why every call below
         ' starts at row 2, why A1:F1 is bolded and why panes freeze at row 2.
-        iRet = oExcel.ADORecordsetToExcel(rs, 1)
+        iRet = oExcel.ADORecordsetToExcel(rs, 1, GardeVel.Excel.ColType.central_col, GardeVel.Excel.DisplayType.xloNormal, True)
 
         rs.Close()
         cn.Close()
@@ -506,7 +506,7 @@ Public Class frmMain
 
         rs = cn.Execute(sSQL)
         iRet = oExcel.SetCalculation(GardeVel.Excel.CalcType.xlCalculationManual)
-        iRet = oExcel.ADORecordsetToExcel(rs, 1)
+        iRet = oExcel.ADORecordsetToExcel(rs, 1, GardeVel.Excel.ColType.central_col, GardeVel.Excel.DisplayType.xloNormal, True)
 
         rs.Close()
         cn.Close()
@@ -598,7 +598,7 @@ Public Class frmMain
 
         rs = cn.Execute(sSQL)
         iRet = oExcel.SetCalculation(GardeVel.Excel.CalcType.xlCalculationManual)
-        iRet = oExcel.ADORecordsetToExcel(rs, 1)
+        iRet = oExcel.ADORecordsetToExcel(rs, 1, GardeVel.Excel.ColType.central_col, GardeVel.Excel.DisplayType.xloNormal, True)
         rs.Close()
         cn.Close()
         rs = Nothing

@@ -8,7 +8,12 @@ Partial Public Class frmMisc
     ''' </summary>
     Friend WithEvents StatusBar1 As System.Windows.Forms.StatusBar
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+    End Sub
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         Dim myDictionary As New MyDictionary
         Dim items
@@ -45,17 +50,17 @@ Partial Public Class frmMisc
     End Sub
 
 
-    Private Sub frmMisc_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmMisc_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Every button works on this workbook, so it must be open before any click. It is released
         ' by the CloseExcel call in frmMisc_Closed.
         i = oExcel.OpenWorkbook(Me, AppPath & "\sample2.xls", "Sheet1", False, "", "", False)
     End Sub
 
-    Private Sub frmMisc_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmMisc_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         oExcel.CloseExcel(False)
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
 
         Dim myDictionary As New MyDictionary
 
@@ -72,7 +77,7 @@ Partial Public Class frmMisc
 
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
 
         Dim myCollection As New Collection
         Dim collCount As Integer
@@ -96,7 +101,7 @@ Partial Public Class frmMisc
         End If
     End Sub
 
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
 
         Dim myDictionary As New MyDictionary
 
@@ -149,7 +154,7 @@ Partial Public Class frmMisc
         End If
     End Sub
 
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
 
         Dim text As String = "EA"
         Dim addrArray
@@ -188,7 +193,7 @@ Partial Public Class frmMisc
 
     End Sub
 
-    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
 
         Dim text As String = "EA"
         Dim newText As String = "XX"
@@ -214,7 +219,7 @@ Partial Public Class frmMisc
             Next
             MsgBox(msg, MsgBoxStyle.OkOnly, "Replaced Cells")
 
-        ElseIf i = -4 Then
+        ElseIf i = 0 Then
             MsgBox("Text '" & text & "' not found.")
         Else
             MsgBox("An error has occurred.")
@@ -222,7 +227,7 @@ Partial Public Class frmMisc
 
     End Sub
 
-    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
 
         Dim text As String = "EA"
         Dim addrArray
@@ -256,7 +261,7 @@ Partial Public Class frmMisc
 
     End Sub
 
-    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
 
         Dim text As String = "EA"
         Dim newText As String = "XX"
@@ -279,22 +284,22 @@ Partial Public Class frmMisc
 
             MsgBox(msg, MsgBoxStyle.OkOnly, "Replaced Cells")
 
-        ElseIf i = -4 Then
+        ElseIf i = -3 Then
             MsgBox("Text '" & text & "' not found.")
         Else
             MsgBox("An error has occurred.")
         End If
     End Sub
 
-    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         i = oExcel.FreezePanes(5, Excel.ColType.ctNumeric, 0, Excel.ColType.ctAlpha)
     End Sub
 
-    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         i = oExcel.UnfreezePanes()
     End Sub
 
-    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
 
         startTime = Now()
         Dim xmlArray
@@ -315,11 +320,11 @@ Partial Public Class frmMisc
 
     End Sub
 
-    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click
         MsgBox(oExcel.IsExcelUp())
     End Sub
 
-    Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
 
         Dim myCollection As New Collection
 
@@ -337,7 +342,7 @@ Partial Public Class frmMisc
 
     End Sub
 
-    Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
 
         'sort by first column
         Dim sortArray(1) As Object
@@ -370,7 +375,7 @@ Partial Public Class frmMisc
 
     End Sub
 
-    Private Sub Button15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button15.Click
 
         ' arr(9) has 10 elements, indexes 0 to 9. The values 1 to 10 are stored as strings.
         Dim arr(9) As String
@@ -383,28 +388,28 @@ Partial Public Class frmMisc
         StatusBar1.Text = Now.Subtract(startTime).ToString & " seconds"
 
         If i = 1 Then
-            Shell("notepad.exe " & AppPath & "\OneD.csv", AppWinStyle.NormalFocus)
+            Shell("notepad.exe """ & AppPath & "\OneD.csv""", AppWinStyle.NormalFocus)
         End If
 
     End Sub
 
-    Private Sub Button16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button16.Click
         i = oExcel.CopyRange("K1:K5", "L1", Excel.PasteType.xlPasteAll, Excel.PasteSpecialOperation.xlPasteSpecialOperationNone, False, False, Nothing)
     End Sub
 
-    Private Sub Button17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button17.Click
 
         startTime = Now()
         i = oExcel.ADODatabaseTableToTextFile("MyDSN", "Select AU_ID As [ID Number], [Year Born] As [Birth Date], Author As [Author Name] From Authors", AppPath & "\Authors.csv", "", "", True, ",", False)
         StatusBar1.Text = Now.Subtract(startTime).ToString & " seconds"
 
         If i = 1 Then
-            Shell("notepad.exe " & AppPath & "\authors.csv", AppWinStyle.NormalFocus)
+            Shell("notepad.exe """ & AppPath & "\Authors.csv""", AppWinStyle.NormalFocus)
         End If
 
     End Sub
 
-    Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button18.Click
 
         Dim dbConnection As New ADODB.Connection
         Dim dbrs As ADODB.Recordset
@@ -430,12 +435,12 @@ Partial Public Class frmMisc
         dbConnection = Nothing
 
         If i = 1 Then
-            Shell("notepad.exe " & AppPath & "\Authors.txt", AppWinStyle.NormalFocus)
+            Shell("notepad.exe """ & AppPath & "\authors.txt""", AppWinStyle.NormalFocus)
         End If
 
     End Sub
 
-    Private Sub Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button19.Click
 
         ' Bounds are inclusive, so this gives 11 rows by 10 columns, or 110 cells. They are filled
         ' row by row: row 0 holds 1 to 10 and row 10 holds 101 to 110.
@@ -456,12 +461,12 @@ Partial Public Class frmMisc
         StatusBar1.Text = Now.Subtract(startTime).ToString & " seconds"
 
         If i = 1 Then
-            Shell("notepad.exe " & AppPath & "\TwoD.csv", AppWinStyle.NormalFocus)
+            Shell("notepad.exe """ & AppPath & "\TwoD.csv""", AppWinStyle.NormalFocus)
         End If
 
     End Sub
 
-    Private Sub Button20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button20.Click
 
         Dim range0
         Dim range1
@@ -474,7 +479,7 @@ Partial Public Class frmMisc
         i = oExcel.SortRange("H12:I19", range0, Excel.SortOrderType.xlAscending, range1, Excel.SortOrderType.xlAscending)
     End Sub
 
-    Private Sub Button21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button21.Click
         i = oExcel.MoveRange("K1:K5", "M1", Excel.PasteType.xlPasteAll, Excel.PasteSpecialOperation.xlPasteSpecialOperationNone, False, False, Nothing)
     End Sub
 

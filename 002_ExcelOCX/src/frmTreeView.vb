@@ -103,7 +103,7 @@ Public Class frmTreeView
         i = oExcel.TwoDArrayToTextFile(vArray, AppPath & "\treeview.txt", vbTab, False)
         If i = 1 Then
             ' With Wait set to False, Shell returns at once instead of waiting for Notepad.
-            Shell("notepad.exe " & AppPath & "\treeview.txt", AppWinStyle.NormalFocus, False, -1)
+            Shell("notepad.exe """ & AppPath & "\treeview.txt""", AppWinStyle.NormalFocus, False, -1)
         End If
 
     End Sub
