@@ -80,6 +80,31 @@ Public Module Harness
         m_ui.Invoke(a)
     End Sub
 
+    ''' <summary>A fresh copy of a sample (or of any file) under a new name in the scratch folder.</summary>
+    Public Function FreshCopy(ByVal strName As String) As String
+        Dim f = Path.Combine(Scratch, Guid.NewGuid().ToString("N") & Path.GetExtension(strName))
+        File.Copy(If(File.Exists(strName), strName, SampleFile(strName)), f)
+        Return f
+    End Function
+
+    ''' <summary>Opens a fresh copy of a sample workbook (hidden) as the library's current one; "" adds a new workbook.</summary>
+    Public Function OpenBook(Optional ByVal strName As String = "", Optional ByVal objSheet As Object = "Sheet1", Optional ByVal strPassword As String = "") As String
+        Dim f = If(strName = "", "", FreshCopy(strName))
+        Assert.Equal(1S, OnUi(Function() XL.OpenWorkbook(UiForm, f, objSheet, False, strPassword, strPassword, True)))
+        Return f
+    End Function
+
+    ''' <summary>The current workbook as the Excel stand-in saves it (a copy; the workbook stays open).</summary>
+    Public Function SavedBook() As String
+        Dim f = Path.Combine(Scratch, Guid.NewGuid().ToString("N") & ".xls")
+        OnUi(Sub()
+                 Dim wb As Object = Nothing
+                 XL.GetWorkbookObject(wb)
+                 wb.SaveCopyAs(f)
+             End Sub)
+        Return File.ReadAllText(f)
+    End Function
+
     ''' <summary>A control and everything inside it.</summary>
     Public Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
