@@ -46,13 +46,13 @@ Partial Public Class Excel
                         If blnReplaceAll Then
                             objSheet.range(strCellAddress).Formula = strReplaceWithText
                         Else
-                            objSheet.range(strCellAddress).Formula = Replace(objSheet.range(strCellAddress).Formula, strTextToFind, strReplaceWithText)
+                            objSheet.range(strCellAddress).Formula = Replace(objSheet.range(strCellAddress).Formula, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                         End If
                     Case CellDataType.xloValues
                         If blnReplaceAll Then
                             objSheet.range(strCellAddress).Value = strReplaceWithText
                         Else
-                            objSheet.range(strCellAddress).Value = Replace(objSheet.range(strCellAddress).Value, strTextToFind, strReplaceWithText)
+                            objSheet.range(strCellAddress).Value = Replace(objSheet.range(strCellAddress).Value, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                         End If
                     Case CellDataType.xloComments
                         If blnReplaceAll Then
@@ -83,7 +83,7 @@ Partial Public Class Excel
                                 objTempCells = GetCommentCells(objSheet)
                                 For Each objCell In objTempCells
                                     strOldFormula = objCell.Comment.Text
-                                    strNewFormula = Replace(strOldFormula, strTextToFind, strReplaceWithText)
+                                    strNewFormula = Replace(strOldFormula, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                                     objCell.Comment.Text(strNewFormula)
                                     objCell.Comment.Shape.TextFrame.Characters.Font.Bold = False
                                     If blnFirstRun Then
@@ -116,13 +116,13 @@ Partial Public Class Excel
                             If blnReplaceAll Then
                                 objSheet.range(strCellAddress).Formula = strReplaceWithText
                             Else
-                                objSheet.range(strCellAddress).Formula = Replace(objSheet.range(strCellAddress).Formula, strTextToFind, strReplaceWithText)
+                                objSheet.range(strCellAddress).Formula = Replace(objSheet.range(strCellAddress).Formula, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                             End If
                         Case CellDataType.xloValues
                             If blnReplaceAll Then
                                 objSheet.range(strCellAddress).Value = strReplaceWithText
                             Else
-                                objSheet.range(strCellAddress).Value = Replace(objSheet.range(strCellAddress).Value, strTextToFind, strReplaceWithText)
+                                objSheet.range(strCellAddress).Value = Replace(objSheet.range(strCellAddress).Value, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                             End If
                     End Select
                     If intCellData = CellDataType.xloFormulas Or intCellData = CellDataType.xloValues Then

@@ -361,6 +361,7 @@ Invalid_Range:
         End If
         ' Still under Resume Next, so a SaveAs failure only sets Err, which the next check turns
         ' into -3.
+        Err.Clear()
         objWorkbook.SaveAs(fileName:=strFileName, FileFormat:=intFileFormat, Password:=strPassword, WriteResPassword:=strWriteResPassword)
         If Err.Number Then
             SaveWorkbookAs = -3

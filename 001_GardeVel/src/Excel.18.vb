@@ -91,7 +91,7 @@ Partial Public Class Excel
                     If blnReplaceAll Then
                         objWorksheet.range(strTmp).Value = strReplaceWithText
                     Else
-                        objWorksheet.range(strTmp).Value = Replace(objWorksheet.range(strTmp).Value, strTextToFind, strReplaceWithText)
+                        objWorksheet.range(strTmp).Value = Replace(objWorksheet.range(strTmp).Value, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                     End If
                 Case CellDataType.xloComments
                     If blnReplaceAll Then
@@ -129,7 +129,7 @@ Partial Public Class Excel
                             ' absent.
                             For Each objCell In objComments
                                 strCurCommentText = objCell.Comment.Text
-                                strNewCommentText = Replace(strCurCommentText, strTextToFind, strReplaceWithText)
+                                strNewCommentText = Replace(strCurCommentText, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
 
                                 objCell.Comment.Text(strNewCommentText)
                                 objCell.Comment.Shape.TextFrame.Characters.Font.Bold = False
@@ -175,7 +175,7 @@ Partial Public Class Excel
                                 objWorksheet.range(strTmp).Formula = _
                                         Replace(objWorksheet.range(strTmp).Formula, _
                                                     strTextToFind, _
-                                                    strReplaceWithText _
+                                                    strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text) _
                                                 )
                             End If
                         Case CellDataType.xloValues
@@ -185,7 +185,7 @@ Partial Public Class Excel
                                 objWorksheet.range(strTmp).Value = _
                                         Replace(objWorksheet.range(strTmp).Value, _
                                                     strTextToFind, _
-                                                    strReplaceWithText _
+                                                    strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text) _
                                                 )
                             End If
                     End Select

@@ -694,6 +694,7 @@ errEH:
                     For lngC2 = intStartCol To intEndCol
                         strCell2 = strCell2 & objWorksheet.Cells(lngR2, lngC2).Value
                     Next lngC2
+                    If blnStopAtEmptyRow And Trim(strCell2) = "" Then Exit For
 
                     'compare
                     intMatch = StrComp(strCell1, strCell2, IIf(blnBinaryCompare, CompareMethod.Binary, CompareMethod.Text))

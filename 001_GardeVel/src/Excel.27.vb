@@ -85,6 +85,7 @@ Partial Public Class Excel
 
         'Insert another paragraph to reset the attributes.
         objParagraph.Range.InsertParagraphAfter()
+        objParagraph = objParagraph.Next
 
         'Reset the paragraph attributes to the default values that was 
         'saved before we made our changes.

@@ -374,6 +374,7 @@ Partial Public Class Excel
 		'	Check for Excel.  If not running, bail back out
 		'=====================================================================================================================
 
+		On Error Resume Next		' a stale Err from an earlier call would read as -2
 		If Not IsExcelUp() Then
 			UnprotectWorksheet = -1			' Excel Is Not running
 			Exit Function
@@ -465,6 +466,7 @@ Unprotect_Err:
 		'	Check for Excel.  If not running, bail back out
 		'=====================================================================================================================
 
+		On Error Resume Next		' a stale Err from an earlier call would read as -2
 		If Not IsExcelUp() Then
 			UnprotectWorkbook = -1			' Excel Is Not running
 			Exit Function

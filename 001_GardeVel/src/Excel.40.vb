@@ -276,6 +276,7 @@ Partial Public Class Excel
         Dim blnIsName As Boolean
         Dim IVarInput As Short
 		Dim OWBook As Object
+		On Error Resume Next		' a stale Err from an earlier call would read as -2
 		If IsExcelUp = False Then
 			ProtectWorkbook = -1
 			Exit Function
@@ -353,6 +354,7 @@ PW_err:
         Dim blnIsName As Boolean
         Dim IVarInput As Short
 		Dim OWSheet As Object
+		On Error Resume Next		' a stale Err from an earlier call would read as -2
 		If IsExcelUp = False Then
 			ProtectWorksheet = -1
 			Exit Function

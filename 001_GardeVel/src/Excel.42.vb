@@ -375,7 +375,7 @@ ErrorHandler:
 
 
 ExitMe:
-        objRecd.MoveFirst()
+        If Not (objRecd.BOF And objRecd.EOF) Then objRecd.MoveFirst()
         Return -4
     End Function
 

@@ -131,7 +131,7 @@ Partial Public Class Excel
 
 L0:
         ' On any error the array may be partly filled. The recordset is still rewound.
-        objRecd.MoveFirst()
+        If Not (objRecd.BOF And objRecd.EOF) Then objRecd.MoveFirst()
         Return -2
     End Function
 #End Region

@@ -163,7 +163,7 @@ ADORecordsetToWord_Err:
         objDocument = Nothing
         objWord = Nothing
 
-        objRecd.MoveFirst()
+        If Not (objRecd.BOF And objRecd.EOF) Then objRecd.MoveFirst()
         Return -2
     End Function
 #End Region
@@ -329,7 +329,7 @@ ADORecordsetToWord_Err:
 
 ADORecordsetToText_Err:
         objCBuffer = Nothing
-        objRecd.MoveFirst()
+        If Not (objRecd.BOF And objRecd.EOF) Then objRecd.MoveFirst()
         Return -1
     End Function
 

@@ -185,7 +185,7 @@ ExErr:
         objConn.BeginTrans()
         'Check overwrite flag
         If blnOverwrite Then
-            objRecd.MoveFirst()
+            If Not (objRecd.BOF And objRecd.EOF) Then objRecd.MoveFirst()
             'Delete any existing entries
             Do While Not objRecd.EOF
                 ' After Delete the current record is the deleted one; MoveNext steps on to the

@@ -88,6 +88,7 @@ Partial Public Class Excel
             ' A cell whose displayed text is empty ends the group, and its sum is written into
             ' that blank row.
             If objWorksheet.Cells(lngIndex, intCol).Text = "" Then
+                If lngRowOffset = 0 Then strCellRange = GetRange(lngIndex + 1, intCol, 0, 0) : Continue For
                 'Expand our range to include the current index - 1
                 strEndRange = GetRange(lngIndex - 1, intCol, 0, 0)
 
@@ -116,7 +117,7 @@ Partial Public Class Excel
 
                 If blnSpaced = True Then lngIndex = lngIndex + 1
                 If blnStopAtEmptyCell = True Then
-                    If objWorksheet.Cells(lngIndex + 1, intCol).Text = "" Then Exit For
+                    If objWorksheet.Cells(lngIndex + 1, intCol).Text = "" Then lngIndex = lngIndex + IIf(blnSpaced, 0, 1) : Exit For
                 End If
 
                 dblValue = 0

@@ -207,7 +207,7 @@ Failed:
         If blnAddInteractivity Then intInteractivity = 1
 
         ' The random number becomes the DivID of the published item.
-        With objWorkbook.PublishObjects.Add(intType, strFile, strSheet, strRange, intInteractivity, Me.UniqueFileName, "")
+        With objWorkbook.PublishObjects.Add(intType, strFile, strSheet, strRange, intInteractivity, Me.UniqueFileName, strTitle)
             .Publish(True)
             ' Keeps later saves of the workbook from rewriting the page.
             .AutoRepublish = False

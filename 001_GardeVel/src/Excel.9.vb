@@ -57,7 +57,7 @@ Partial Public Class Excel
                 If blnReplaceAll Then
                     objWorksheet.range(strAddress).Formula = strReplaceWithText
                 Else
-                    objWorksheet.range(strAddress).Formula = Replace(objWorksheet.range(strAddress).Formula, strTextToFind, strReplaceWithText)
+                    objWorksheet.range(strAddress).Formula = Replace(objWorksheet.range(strAddress).Formula, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                 End If
 
             Case CellDataType.xloValues
@@ -65,7 +65,7 @@ Partial Public Class Excel
                 If blnReplaceAll Then
                     objWorksheet.range(strAddress).Value = strReplaceWithText
                 Else
-                    objWorksheet.range(strAddress).Value = Replace(objWorksheet.range(strAddress).Value, strTextToFind, strReplaceWithText)
+                    objWorksheet.range(strAddress).Value = Replace(objWorksheet.range(strAddress).Value, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                 End If
 
             ' This branch scans every comment cell on the sheet, not just strRange, and returns
@@ -112,7 +112,7 @@ Partial Public Class Excel
                             Dim strNewComment As String
 
                             strComment = objCell.Comment.Text
-                            strNewComment = Replace(strComment, strTextToFind, strReplaceWithText)
+                            strNewComment = Replace(strComment, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
 
                             objCell.Comment.Text(strNewComment)
 
@@ -157,7 +157,7 @@ LoopToFindNext:
                 If blnReplaceAll Then
                     objWorksheet.range(strAddress).Formula = strReplaceWithText
                 Else
-                    objWorksheet.range(strAddress).Formula = Replace(objWorksheet.range(strAddress).Formula, strTextToFind, strReplaceWithText)
+                    objWorksheet.range(strAddress).Formula = Replace(objWorksheet.range(strAddress).Formula, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                 End If
 
 
@@ -166,7 +166,7 @@ LoopToFindNext:
                 If blnReplaceAll Then
                     objWorksheet.range(strAddress).Value = strReplaceWithText
                 Else
-                    objWorksheet.range(strAddress).Value = Replace(objWorksheet.range(strAddress).Value, strTextToFind, strReplaceWithText)
+                    objWorksheet.range(strAddress).Value = Replace(objWorksheet.range(strAddress).Value, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
                 End If
 
         End Select

@@ -159,7 +159,7 @@ Partial Public Class Excel
                 End With
             End If
         Next i
-        If blnSwitchToExcel Then AppActivate(objExcel.Caption)
+        If blnSwitchToExcel Then SwitchToExcel()
         Return 1
 
 Error_label:
