@@ -92,7 +92,7 @@ Namespace ADODB
                 For Each l In File.ReadAllLines(ini)
                     Dim m = Regex.Match(l, "^\s*(?:\[(.*)\]|Database\s*=\s*(.*?))\s*$", RegexOptions.IgnoreCase)
                     If m.Groups(1).Success Then sec = m.Groups(1).Value
-                    If m.Groups(2).Success AndAlso String.Compare(sec, name, True) = 0 Then Return Path.Combine(Path.GetDirectoryName(Path.GetFullPath(ini)), m.Groups(2).Value.Replace("\"c, "/"c))
+                    If m.Groups(2).Success AndAlso String.Compare(sec, name, True) = 0 Then Return Path.Combine(Path.GetDirectoryName(Path.GetFullPath(ini)), m.Groups(2).Value)
                 Next
             End If
             Throw Fail(-2147467259, "[Microsoft][ODBC Driver Manager] Data source name not found and no default driver specified")
@@ -100,16 +100,18 @@ Namespace ADODB
 
         ' The file as named, else the one whose name differs only in case (the code spells Author.mdb both ways).
         Private Shared Function Real(p As String) As String
-            If File.Exists(p) Then Return p
-            p = p.Replace("\"c, "/"c)
-            Dim d = Path.GetDirectoryName(p), n = Path.GetFileName(p), r As String = Nothing
-            If d = "" Then d = "."
-            If Directory.Exists(d) Then
-                For Each f In Directory.GetFiles(d)
-                    If Path.GetFileName(f) = n Then Return p
-                    If r Is Nothing AndAlso String.Compare(Path.GetFileName(f), n, True) = 0 Then r = f
-                Next
-            End If
+            ' Names as the directory lists them: SQLite opens files itself, past Mono's path mapping.
+            Dim r As String = Nothing
+            For Each q In {p.Replace("\"c, "/"c), p}
+                Dim d = Path.GetDirectoryName(q), n = Path.GetFileName(q)
+                If d = "" Then d = "."
+                If Directory.Exists(d) Then
+                    For Each f In Directory.GetFiles(d)
+                        If Path.GetFileName(f) = n Then Return f
+                        If r Is Nothing AndAlso String.Compare(Path.GetFileName(f), n, True) = 0 Then r = f
+                    Next
+                End If
+            Next
             If r Is Nothing Then Throw Fail(-2147467259, "Could not find file '" & p & "'.")
             Return r
         End Function

@@ -77,6 +77,7 @@ Namespace ADODB
         End Sub
 
         Private Sub ReadDb(sql As String)
+            If Regex.IsMatch(sql, "^\s*(\[[^\]]+\]|\w+)\s*$") Then sql = "SELECT * FROM " & sql.Trim()
             Dim m = Regex.Match(sql, "^\s*select\s+(.+?\s+from\s+(\[[^\]]+\]|\w+))\s*;?\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If m.Success Then Table = m.Groups(2).Value : sql = "SELECT rowid, " & m.Groups(1).Value
             Dim k = If(m.Success, 1, 0)
@@ -100,7 +101,9 @@ Namespace ADODB
         ' MSXML data source: one row per child of the root, its child elements as fields, then $Text.
         Private Sub ReadXml(file As String)
             Dim d As New XmlDocument
-            d.Load(If(IO.File.Exists(file), file, file.Replace("\"c, "/"c)))
+            Using s = IO.File.OpenRead(If(IO.File.Exists(file), file, file.Replace("\"c, "/"c)))
+                d.Load(s)
+            End Using
             Dim recs = d.DocumentElement.ChildNodes.OfType(Of XmlElement).ToList()
             For Each e In recs.SelectMany(Function(x) x.ChildNodes.OfType(Of XmlElement))
                 If Not Names.Contains(e.Name) Then Names.Add(e.Name)

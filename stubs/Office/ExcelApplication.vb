@@ -191,7 +191,7 @@ Namespace XlStandIn
 
         Public ReadOnly Property MemoryUsed As Double
             Get
-                Return Math.Min(1048576, Environment.WorkingSet \ 1024)
+                Return Math.Min(1048576, Diagnostics.Process.GetCurrentProcess().WorkingSet64 \ 1024)
             End Get
         End Property
 

@@ -42,7 +42,8 @@ Namespace XlStandIn
 
         Private Shared Function IoPath(ByVal f As String) As String
             If IO.File.Exists(f) OrElse Not f.Contains("\") Then Return f
-            Return f.Replace("\"c, "/"c)
+            Dim m = f.Replace("\"c, "/"c)
+            Return If(IO.File.Exists(m) OrElse IO.Directory.Exists(Xl.Folder(m)), m, f)
         End Function
 
         Public Shared Function Load(ByVal app As Application, ByVal strFile As String, ByVal strPassword As String, ByVal strWritePassword As String) As Workbook

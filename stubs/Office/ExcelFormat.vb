@@ -146,6 +146,7 @@ Namespace XlStandIn
             End Get
             Set(ByVal v As Object)
                 Dim n = If(TypeOf v Is Boolean, If(CBool(v), 2, -4142), Convert.ToInt32(v))
+                If Not {-4142, 2, -4119, 4, 5}.Contains(n) Then Throw Xl.Fail()
                 r.SetFmt("underline", If(n = -4142, Nothing, CStr(n)))
             End Set
         End Property

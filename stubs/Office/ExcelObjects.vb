@@ -397,7 +397,7 @@ Namespace XlStandIn
             sb.Append("</table></div></body></html>" & vbLf)
             Dim f = Xl.Str(Props("Filename"))
             Try
-                IO.File.WriteAllText(If(IO.File.Exists(f) OrElse Not f.Contains("\") OrElse IO.Directory.Exists(Xl.Folder(f)), f, f.Replace("\"c, "/"c)), sb.ToString(), New Text.UTF8Encoding(False))
+                IO.File.WriteAllText(If(IO.File.Exists(f) OrElse Not f.Contains("\") OrElse Not IO.Directory.Exists(Xl.Folder(f.Replace("\"c, "/"c))), f, f.Replace("\"c, "/"c)), sb.ToString(), New Text.UTF8Encoding(False))
             Catch ex As Exception
                 Throw Xl.Fail()
             End Try

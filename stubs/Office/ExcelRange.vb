@@ -342,6 +342,14 @@ Namespace XlStandIn
         Public Sub Calculate()
         End Sub
 
+        Public Sub PrintOut(Optional ByVal From As Object = Nothing, Optional ByVal [To] As Object = Nothing, Optional ByVal Copies As Object = Nothing)
+            Sheet.Record("print", "PrintOut", Address(False, False), From, [To], Copies)
+        End Sub
+
+        Public Sub PrintPreview(Optional ByVal EnableChanges As Object = Nothing)
+            Sheet.Record("print", "PrintPreview", Address(False, False))
+        End Sub
+
         ' ---- clearing ----
 
         Private Sub ForUsed(ByVal f As Action(Of Integer, Integer, Cell))
@@ -550,6 +558,7 @@ Namespace XlStandIn
                 Return H(A0.R1)
             End Get
             Set(ByVal v As Object)
+                If Convert.ToDouble(v) < 0 OrElse Convert.ToDouble(v) > 409 Then Throw Xl.Fail()
                 SetLines(False, "height", Xl.NumText(Convert.ToDouble(v)))
             End Set
         End Property
@@ -559,6 +568,7 @@ Namespace XlStandIn
                 Return W(A0.C1)
             End Get
             Set(ByVal v As Object)
+                If Convert.ToDouble(v) < 0 OrElse Convert.ToDouble(v) > 255 Then Throw Xl.Fail()
                 SetLines(True, "width", Xl.NumText(Convert.ToDouble(v)))
             End Set
         End Property
@@ -736,17 +746,19 @@ Namespace XlStandIn
         Friend Sub PasteFrom(ByVal clip As Clip, ByVal intPaste As Integer, ByVal intOp As Integer, ByVal blnSkip As Boolean, ByVal blnTrans As Boolean)
             Dim r0 = A0.R1, c0 = A0.C1
             Dim nr = If(blnTrans, clip.Cols, clip.Rows), nc = If(blnTrans, clip.Rows, clip.Cols)
-            Dim dst As New Area(r0, c0, Math.Min(Xl.MaxRow, r0 + nr - 1), Math.Min(Xl.MaxCol, c0 + nc - 1))
+            Dim tr = If(A0.Rows Mod nr = 0, A0.Rows \ nr, 1), tc = If(A0.Cols Mod nc = 0, A0.Cols \ nc, 1)
+            Dim dst As New Area(r0, c0, Math.Min(Xl.MaxRow, r0 + nr * tr - 1), Math.Min(Xl.MaxCol, c0 + nc * tc - 1))
             Sheet.CheckWrite({dst})
             Dim vals = intPaste = -4104 OrElse intPaste = -4163 OrElse intPaste = -4123 OrElse intPaste = 12 OrElse intPaste = 11 OrElse intPaste = 7 OrElse intPaste = 13
             Dim fmts = intPaste = -4104 OrElse intPaste = -4122 OrElse intPaste = 7 OrElse intPaste = 13
             Dim cells As New Dictionary(Of Long, Cell)
+            For t = 0 To tr * tc - 1
             For i = 0 To clip.Rows - 1
                 For j = 0 To clip.Cols - 1
                     Dim x As Cell = Nothing
                     clip.Cells.TryGetValue(Worksheet.Key(i, j), x)
                     If blnSkip AndAlso (x Is Nothing OrElse (x.Value Is Nothing AndAlso x.Formula Is Nothing)) Then Continue For
-                    Dim r = r0 + If(blnTrans, j, i), c = c0 + If(blnTrans, i, j)
+                    Dim r = r0 + (t \ tc) * nr + If(blnTrans, j, i), c = c0 + (t Mod tc) * nc + If(blnTrans, i, j)
                     If r > Xl.MaxRow OrElse c > Xl.MaxCol Then Continue For
                     Dim y = If(Sheet.GetCell(r, c)?.Clone(), New Cell)
                     If vals Then
@@ -771,6 +783,7 @@ Namespace XlStandIn
                     If intPaste = -4144 Then y.SetFmt("comment", x?.Fmt("comment"))
                     cells(Worksheet.Key(r, c)) = y
                 Next
+            Next
             Next
             For Each p In cells : Sheet.Put(CInt(p.Key >> 10), CInt(p.Key And 1023), p.Value) : Next
             Sheet.Changed()

@@ -222,14 +222,23 @@ Namespace XlStandIn
             Dim x = GetCell(r, c)
             If x Is Nothing Then Return Nothing
             If x.Formula Is Nothing Then Return x.Value
-            Dim k = Key(r, c)
+            Dim k = Key(r, c), v As Object = Nothing
+            If m_objMemo IsNot Nothing AndAlso m_objMemo.TryGetValue(k, v) Then Return v
             If Not m_objBusy.Add(k) Then Return 0.0
+            Dim top = m_objMemo Is Nothing
+            If top Then m_objMemo = New Dictionary(Of Long, Object)
             Try
-                Return Calc.Eval(Me, r, c, x.Formula)
+                v = Calc.Eval(Me, r, c, x.Formula)
+                m_objMemo(k) = v
+                Return v
             Finally
                 m_objBusy.Remove(k)
+                If top Then m_objMemo = Nothing
             End Try
         End Function
+
+        ''' <summary>Values worked out during one top-level calculation (a chain of formulas is then worked out once per cell).</summary>
+        Private m_objMemo As Dictionary(Of Long, Object)
 
         ''' <summary>A format of a cell: its own, else its row's, else its column's.</summary>
         Friend Function FmtOf(ByVal r As Integer, ByVal c As Integer, ByVal k As String) As String

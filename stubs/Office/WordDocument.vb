@@ -136,7 +136,7 @@ Namespace WdStandIn
         End Function
 
         Friend Shared Function FullPath(ByVal s As String) As String
-            If IO.Path.DirectorySeparatorChar = "/"c Then s = s.Replace("\", "/")
+            If IO.Path.DirectorySeparatorChar = "/"c AndAlso Not File.Exists(s) Then s = s.Replace("\", "/")
             Return IO.Path.GetFullPath(s)
         End Function
 
@@ -217,6 +217,11 @@ Namespace WdStandIn
                 Return New Range(Doc, {Me})
             End Get
         End Property
+
+        ''' <summary>The Count-th paragraph after this one, or Nothing.</summary>
+        Public Function [Next](Optional ByVal Count As Object = 1) As Paragraph
+            Return Doc.Blocks.Skip(Doc.Blocks.IndexOf(Me) + 1).OfType(Of Paragraph).ElementAtOrDefault(CInt(Count) - 1)
+        End Function
 
         ''' <summary>The paragraph format (SpaceAfter) is kept on the paragraph itself.</summary>
         Public ReadOnly Property Format As Paragraph

@@ -30,11 +30,14 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         Private Sub Fill()
             Items.Clear()
             If Not Directory.Exists(mPath) Then Exit Sub
+            Dim l As New Collections.Generic.List(Of String)
             For Each p As String In mPattern.Split(";"c)
                 For Each f As String In Directory.GetFiles(mPath, p.Trim())
-                    If Not Items.Contains(IO.Path.GetFileName(f)) Then Items.Add(IO.Path.GetFileName(f))
+                    If Not l.Contains(IO.Path.GetFileName(f)) Then l.Add(IO.Path.GetFileName(f))
                 Next
             Next
+            l.Sort(StringComparer.OrdinalIgnoreCase)
+            Items.AddRange(l.ToArray())
         End Sub
     End Class
 
@@ -53,7 +56,10 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             Set(ByVal value As String)
                 mPath = value
                 Items.Clear()
-                If Directory.Exists(value) Then Items.AddRange(Directory.GetDirectories(value))
+                If Not Directory.Exists(value) Then Exit Property
+                Dim a As String() = Directory.GetDirectories(value)
+                Array.Sort(a, StringComparer.OrdinalIgnoreCase)
+                Items.AddRange(a)
             End Set
         End Property
     End Class
