@@ -505,6 +505,7 @@ Partial Public Class frmMisc
         Dim s As String
 
         i = oExcel.HighlightDuplicates(1, ColType.xlColH, 6, ColType.xlColN, True, PatternType.xlGray16, 0, 0, Cells)
+        If Cells Is Nothing Then Cells = New String() {}
         Cells.Sort(Cells)
         For i = LBound(Cells) To UBound(Cells)
             s = s & Cells(i) & vbCrLf

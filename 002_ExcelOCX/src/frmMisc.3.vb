@@ -9,6 +9,7 @@ Partial Public Class frmMisc
 		Dim s As String
 		
 		i = oExcel.HighlightDuplicateRows(28, COL_F, 40, COL_H, True, PAT_YELLOW, 0, 0, sa, False)
+		If sa Is Nothing Then sa = New String() {}
 		sa.Sort(sa)
 		' i is reused as the loop index, which discards the return code from the highlight call.
 		For i = LBound(sa) To UBound(sa)
