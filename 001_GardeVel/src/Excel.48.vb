@@ -88,7 +88,7 @@ Partial Public Class Excel
             ' A cell whose displayed text is empty ends the group, and its sum is written into
             ' that blank row.
             If objWorksheet.Cells(lngIndex, intCol).Text = "" Then
-                If lngRowOffset = 0 Then strCellRange = GetRange(lngIndex + 1, intCol, 0, 0) : Continue For
+                If strCellRange = GetRange(lngIndex, intCol, 0, 0) Then strCellRange = GetRange(lngIndex + 1, intCol, 0, 0) : Continue For
                 'Expand our range to include the current index - 1
                 strEndRange = GetRange(lngIndex - 1, intCol, 0, 0)
 
