@@ -67,17 +67,7 @@ Namespace XlStandIn
             End Get
             Set(ByVal value As Boolean)
                 m_blnVisible = value
-                Try
-                    If value Then
-                        If m_objForm Is Nothing OrElse m_objForm.IsDisposed Then m_objForm = New XlForm(Me)
-                        m_objForm.Text = WindowTitle()
-                        m_objForm.Show()
-                        m_objForm.Fill()
-                    ElseIf m_objForm IsNot Nothing AndAlso Not m_objForm.IsDisposed Then
-                        m_objForm.Hide()
-                    End If
-                Catch ex As Exception
-                End Try
+                OfficeStandIn.AppWindow.Display(m_objForm, value, Function() New XlForm(Me))
             End Set
         End Property
 
@@ -445,22 +435,23 @@ Namespace XlStandIn
 
     ''' <summary>The plain window shown while Visible: the active sheet's used cells in a list.</summary>
     Friend Class XlForm
-        Inherits Windows.Forms.Form
+        Inherits OfficeStandIn.AppWindow
         Private ReadOnly app As Application
         Private ReadOnly lv As New Windows.Forms.ListView With {.Dock = Windows.Forms.DockStyle.Fill, .View = Windows.Forms.View.Details, .FullRowSelect = True, .GridLines = True}
-        Private ReadOnly tm As New Windows.Forms.Timer With {.Interval = 500}
         Private m_intSeen As Integer = -1
 
         Public Sub New(ByVal a As Application)
+            MyBase.New(400)
             app = a
-            Width = 640 : Height = 400
             lv.Columns.Add("Cell", 80) : lv.Columns.Add("Value", 220) : lv.Columns.Add("Formula", 220)
             Controls.Add(lv)
-            AddHandler tm.Tick, Sub() Fill()
-            tm.Start()
         End Sub
 
-        Public Sub Fill()
+        Friend Overrides Function Title() As String
+            Return app.WindowTitle()
+        End Function
+
+        Friend Overrides Sub Fill()
             Try
                 If m_intSeen = app.Changes Then Return
                 m_intSeen = app.Changes
@@ -480,11 +471,6 @@ Namespace XlStandIn
                 lv.EndUpdate()
             Catch
             End Try
-        End Sub
-
-        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-            If disposing Then tm.Dispose()
-            MyBase.Dispose(disposing)
         End Sub
     End Class
 

@@ -46,6 +46,51 @@ Namespace XlStandIn
         End Function
     End Class
 
+    ''' <summary>A collection listed afresh on each call: Count and For Each over List().</summary>
+    Public MustInherit Class XlList(Of T)
+        Implements IEnumerable
+        Friend MustOverride Function List() As List(Of T)
+        Public ReadOnly Property Count As Integer
+            Get
+                Return List().Count
+            End Get
+        End Property
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return List().GetEnumerator()
+        End Function
+    End Class
+
+    ''' <summary>Item(i): the 1-based i-th of the list.</summary>
+    Public MustInherit Class XlItems(Of T)
+        Inherits XlList(Of T)
+        Default Public ReadOnly Property Item(ByVal Index As Object) As T
+            Get
+                Return List()(Convert.ToInt32(Index) - 1)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>Item(name ignoring case | 1-based number); none → error ErrNo.</summary>
+    Public MustInherit Class XlNamed(Of T As Class)
+        Inherits XlList(Of T)
+        Protected ErrNo As Integer = 1004
+        Protected MustOverride Function Key(ByVal x As T) As String
+        Protected Overridable Function Named(ByVal x As T, ByVal s As String) As Boolean
+            Return String.Equals(Key(x), s, StringComparison.OrdinalIgnoreCase)
+        End Function
+        Protected Overridable Function At(ByVal l As List(Of T), ByVal Index As Object) As T
+            Return l.ElementAtOrDefault(Convert.ToInt32(Index) - 1)
+        End Function
+        Default Public ReadOnly Property Item(ByVal Index As Object) As T
+            Get
+                Dim l = List()
+                Dim x = If(TypeOf Index Is String, l.FirstOrDefault(Function(o) Named(o, CStr(Index))), At(l, Index))
+                If x Is Nothing Then Throw Xl.Fail(ErrNo)
+                Return x
+            End Get
+        End Property
+    End Class
+
     Public Module Xl
         Public Const MaxRow As Integer = 65536, MaxCol As Integer = 256
         Private ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture

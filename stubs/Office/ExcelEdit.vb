@@ -206,22 +206,7 @@ Namespace XlStandIn
             Dim q = IntOr(TextQualifier, 1), qc = If(q = 1, """", If(q = 2, "'", ""))
             Dim rows = Sheet.KeysIn(A0).Select(Function(p) New KeyValuePair(Of Integer, String)(p.Key, Display(p.Key, p.Value))).ToList()
             For Each rw In rows
-                Dim s = rw.Value, f As New List(Of String), sb As New StringBuilder, inQ = False, i = 0
-                While i < s.Length
-                    Dim ch = s(i)
-                    If qc <> "" AndAlso ch = qc(0) Then
-                        If inQ AndAlso i + 1 < s.Length AndAlso s(i + 1) = qc(0) Then sb.Append(ch) : i += 1 Else inQ = Not inQ
-                    ElseIf Not inQ AndAlso seps.IndexOf(ch) >= 0 Then
-                        f.Add(sb.ToString()) : sb.Clear()
-                        If Flag(ConsecutiveDelimiter) Then
-                            While i + 1 < s.Length AndAlso seps.IndexOf(s(i + 1)) >= 0 : i += 1 : End While
-                        End If
-                    Else
-                        sb.Append(ch)
-                    End If
-                    i += 1
-                End While
-                f.Add(sb.ToString())
+                Dim f = XlData.SplitLine(rw.Value, seps.ToCharArray(), If(qc = "", ChrW(0), qc(0)), Flag(ConsecutiveDelimiter))
                 Dim r = dst.Row + rw.Key - A0.R1
                 dst.Sheet.CheckWrite({New Area(r, dst.Column, r, dst.Column + f.Count - 1)})
                 For j = 0 To f.Count - 1

@@ -47,24 +47,16 @@ Namespace XlStandIn
 
     ''' <summary>Worksheet.Hyperlinks / Range.Hyperlinks (those anchored in the range); For Each runs over a snapshot.</summary>
     Public Class Hyperlinks
-        Implements IEnumerable
+        Inherits XlList(Of Hyperlink)
         Private ReadOnly ws As Worksheet, ar As List(Of Area)
         Public Sub New(ByVal sheet As Worksheet, ByVal areas As List(Of Area))
             ws = sheet : ar = areas
         End Sub
-        Private Function All() As List(Of Hyperlink)
+        Friend Overrides Function List() As List(Of Hyperlink)
             Return ws.ObjectsAt("hyperlink", ar).Select(Function(b) New Hyperlink(ws, b)).ToList()
         End Function
-        Public ReadOnly Property Count As Integer
-            Get
-                Return All().Count
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return All().GetEnumerator()
-        End Function
         Public Sub Delete()
-            For Each h In All() : h.Delete() : Next
+            For Each h In List() : h.Delete() : Next
         End Sub
         ''' <summary>Links the anchor's first cell (replacing its link); the cell shows TextToDisplay, or the address when it is empty.</summary>
         Public Function Add(ByVal Anchor As Object, ByVal Address As Object, Optional ByVal SubAddress As Object = Nothing, Optional ByVal ScreenTip As Object = Nothing, Optional ByVal TextToDisplay As Object = Nothing) As Hyperlink
@@ -88,10 +80,22 @@ Namespace XlStandIn
         End Function
     End Class
 
-    Public Class Hyperlink
-        Private ReadOnly ws As Worksheet, b As Bag
+    ''' <summary>A sheet's object line seen through a wrapper; Delete removes the line.</summary>
+    Public MustInherit Class SheetItem
+        Friend ReadOnly ws As Worksheet, b As Bag
         Public Sub New(ByVal sheet As Worksheet, ByVal bag As Bag)
             ws = sheet : b = bag
+        End Sub
+        Public Sub Delete()
+            ws.Objects.Remove(b)
+            ws.Changed()
+        End Sub
+    End Class
+
+    Public Class Hyperlink
+        Inherits SheetItem
+        Public Sub New(ByVal sheet As Worksheet, ByVal bag As Bag)
+            MyBase.New(sheet, bag)
         End Sub
         Private Function P(ByVal k As String) As String
             Return If(b.Props.ContainsKey(k), Xl.Str(b.Props(k)), "")
@@ -116,37 +120,20 @@ Namespace XlStandIn
                 Return New Range(ws, Worksheet.AreasOf(b).First())
             End Get
         End Property
-        Public Sub Delete()
-            ws.Objects.Remove(b)
-            ws.Changed()
-        End Sub
     End Class
 
     ''' <summary>Range.FormatConditions: the sheet's conditions whose range overlaps this range.</summary>
     Public Class FormatConditions
-        Implements IEnumerable
+        Inherits XlItems(Of FormatCondition)
         Private ReadOnly r As Range
         Public Sub New(ByVal rng As Range)
             r = rng
         End Sub
-        Private Function All() As List(Of FormatCondition)
+        Friend Overrides Function List() As List(Of FormatCondition)
             Return r.Sheet.ObjectsAt("formatcondition", r.m_lstAreas).Select(Function(b) New FormatCondition(r.Sheet, b)).ToList()
         End Function
-        Public ReadOnly Property Count As Integer
-            Get
-                Return All().Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(ByVal Index As Object) As FormatCondition
-            Get
-                Return All()(Convert.ToInt32(Index) - 1)
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return All().GetEnumerator()
-        End Function
         Public Sub Delete()
-            For Each f In All() : f.Delete() : Next
+            For Each f In List() : f.Delete() : Next
         End Sub
         Public Function Add(ByVal Type As Object, Optional ByVal [Operator] As Object = Nothing, Optional ByVal Formula1 As Object = Nothing, Optional ByVal Formula2 As Object = Nothing) As FormatCondition
             Dim b As New Bag("formatcondition")
@@ -163,9 +150,9 @@ Namespace XlStandIn
 
     ''' <summary>One conditional format; its interior is kept as keys interior / colorindex / pattern of the same object line.</summary>
     Public Class FormatCondition
-        Friend ReadOnly ws As Worksheet, b As Bag
+        Inherits SheetItem
         Public Sub New(ByVal sheet As Worksheet, ByVal bag As Bag)
-            ws = sheet : b = bag
+            MyBase.New(sheet, bag)
         End Sub
         Friend Property P(ByVal k As String) As Object
             Get
@@ -186,10 +173,6 @@ Namespace XlStandIn
                 Return New FcInterior(Me)
             End Get
         End Property
-        Public Sub Delete()
-            ws.Objects.Remove(b)
-            ws.Changed()
-        End Sub
     End Class
 
     Public Class FcInterior

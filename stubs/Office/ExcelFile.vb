@@ -184,30 +184,34 @@ Namespace XlStandIn
                     first = False
                 End If
             Next
-            Try
-                IO.File.WriteAllText(IoPath(strFile), sb.ToString(), New UTF8Encoding(False))
-            Catch ex As Exception
-                Throw Xl.Fail()
-            End Try
+            WriteText(strFile, sb.ToString())
         End Sub
 
         ''' <summary>Each sheet's used range as an HTML table of displayed texts.</summary>
         Public Shared Sub WriteHtml(ByVal strFile As String, ByVal sheets As IEnumerable(Of Worksheet))
             Dim sb As New StringBuilder("<html><head><meta charset=""utf-8""></head><body>" & vbLf)
             For Each ws In sheets
-                Dim a = ws.Used()
-                Dim rg As New Range(ws, a)
-                sb.Append("<h2>" & Net.WebUtility.HtmlEncode(ws.Name) & "</h2>" & vbLf & "<table border=""1"">" & vbLf)
-                For r = a.R1 To a.R2
-                    sb.Append("<tr>")
-                    For c = a.C1 To a.C2 : sb.Append("<td>" & Net.WebUtility.HtmlEncode(rg.Display(r, c)) & "</td>") : Next
-                    sb.Append("</tr>" & vbLf)
-                Next
-                sb.Append("</table>" & vbLf)
+                sb.Append("<h2>" & Net.WebUtility.HtmlEncode(ws.Name) & "</h2>" & vbLf & HtmlTable(ws, ws.Used()) & vbLf)
             Next
             sb.Append("</body></html>" & vbLf)
+            WriteText(strFile, sb.ToString())
+        End Sub
+
+        ''' <summary>The area's displayed texts as an HTML table.</summary>
+        Friend Shared Function HtmlTable(ByVal ws As Worksheet, ByVal a As Area) As String
+            Dim rg As New Range(ws, a), sb As New StringBuilder("<table border=""1"">" & vbLf)
+            For r = a.R1 To a.R2
+                sb.Append("<tr>")
+                For c = a.C1 To a.C2 : sb.Append("<td>" & Net.WebUtility.HtmlEncode(rg.Display(r, c)) & "</td>") : Next
+                sb.Append("</tr>" & vbLf)
+            Next
+            Return sb.Append("</table>").ToString()
+        End Function
+
+        ''' <summary>Writes a file as UTF-8 text; any failure → 1004.</summary>
+        Friend Shared Sub WriteText(ByVal strFile As String, ByVal s As String)
             Try
-                IO.File.WriteAllText(IoPath(strFile), sb.ToString(), New UTF8Encoding(False))
+                IO.File.WriteAllText(IoPath(strFile), s, New UTF8Encoding(False))
             Catch ex As Exception
                 Throw Xl.Fail()
             End Try

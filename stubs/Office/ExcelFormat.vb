@@ -299,7 +299,7 @@ Namespace XlStandIn
 
     ''' <summary>Range.Borders: settings apply to every edge and inside line; Borders(i) via Item.</summary>
     Public Class Borders
-        Implements IEnumerable
+        Inherits XlList(Of Border)
         Private ReadOnly r As Range
         Private Shared ReadOnly All As Integer() = {7, 8, 9, 10, 11, 12}
         Public Sub New(ByVal rng As Range)
@@ -310,13 +310,8 @@ Namespace XlStandIn
                 Return New Border(r, Convert.ToInt32(Index))
             End Get
         End Property
-        Public ReadOnly Property Count As Integer
-            Get
-                Return All.Length
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return All.Select(Function(i) New Border(r, i)).GetEnumerator()
+        Friend Overrides Function List() As List(Of Border)
+            Return All.Select(Function(i) New Border(r, i)).ToList()
         End Function
         Public Property LineStyle As Object
             Get

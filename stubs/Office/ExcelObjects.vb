@@ -76,7 +76,7 @@ Namespace XlStandIn
 
     ''' <summary>Worksheet.Shapes: the sheet's drawing objects in order.</summary>
     Public Class Shapes
-        Implements IEnumerable
+        Inherits XlNamed(Of Shape)
         Friend Shared ReadOnly Kinds As String() = {"picture", "shape", "line", "chart", "control"}
         Private ReadOnly ws As Worksheet
 
@@ -84,7 +84,7 @@ Namespace XlStandIn
             ws = sheet
         End Sub
 
-        Friend Function List() As List(Of Shape)
+        Friend Overrides Function List() As List(Of Shape)
             For i = 0 To ws.Objects.Count - 1
                 If Not TypeOf ws.Objects(i) Is Shape AndAlso Kinds.Contains(ws.Objects(i).Kind) Then ws.Objects(i) = Shape.FromBag(ws, ws.Objects(i))
             Next
@@ -96,23 +96,12 @@ Namespace XlStandIn
             Return strPre & " " & (List().Select(Function(s) Text.RegularExpressions.Regex.Match(s.Name, " (\d+)$")).Where(Function(m) m.Success).Select(Function(m) CInt(m.Groups(1).Value)).DefaultIfEmpty(0).Max() + 1)
         End Function
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List().Count
-            End Get
-        End Property
+        Protected Overrides Function Key(ByVal x As Shape) As String
+            Return x.Name
+        End Function
 
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Shape
-            Get
-                Dim l = List()
-                Dim s = If(TypeOf Index Is String, l.FirstOrDefault(Function(x) String.Equals(x.Name, CStr(Index), StringComparison.OrdinalIgnoreCase)), If(IsNumeric(Index) AndAlso Convert.ToInt32(Index) >= 1 AndAlso Convert.ToInt32(Index) <= l.Count, l(Convert.ToInt32(Index) - 1), Nothing))
-                If s Is Nothing Then Throw Xl.Fail()
-                Return s
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List().GetEnumerator()
+        Protected Overrides Function At(ByVal l As List(Of Shape), ByVal Index As Object) As Shape
+            Return If(IsNumeric(Index) AndAlso Convert.ToInt32(Index) >= 1 AndAlso Convert.ToInt32(Index) <= l.Count, l(Convert.ToInt32(Index) - 1), Nothing)
         End Function
 
         Friend Function Add(ByVal s As Shape) As Shape
@@ -147,40 +136,26 @@ Namespace XlStandIn
 
     ''' <summary>Worksheet.OLEObjects: the sheet's ActiveX controls.</summary>
     Public Class OleObjects
-        Implements IEnumerable
+        Inherits XlNamed(Of Shape)
         Private ReadOnly ws As Worksheet
 
         Public Sub New(ByVal sheet As Worksheet)
             ws = sheet
         End Sub
 
-        Private Function List() As List(Of Shape)
+        Friend Overrides Function List() As List(Of Shape)
             Return ws.Shapes.List().Where(Function(s) s.Kind = "control").ToList()
         End Function
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List().Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Shape
-            Get
-                Dim s = If(TypeOf Index Is String, List().FirstOrDefault(Function(x) String.Equals(x.Name, CStr(Index), StringComparison.OrdinalIgnoreCase)), List().ElementAtOrDefault(Convert.ToInt32(Index) - 1))
-                If s Is Nothing Then Throw Xl.Fail()
-                Return s
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List().GetEnumerator()
+        Protected Overrides Function Key(ByVal x As Shape) As String
+            Return x.Name
         End Function
 
         ''' <summary>Add(ClassType:="Forms.ComboBox.1", ...): a control named like "ComboBox1"; its `.Object` records the control's settings.</summary>
         Public Function Add(Optional ByVal ClassType As Object = Nothing, Optional ByVal Filename As Object = Nothing, Optional ByVal Link As Object = Nothing, Optional ByVal DisplayAsIcon As Object = Nothing, Optional ByVal IconFileName As Object = Nothing, Optional ByVal IconIndex As Object = Nothing, Optional ByVal IconLabel As Object = Nothing, Optional ByVal Left As Object = Nothing, Optional ByVal Top As Object = Nothing, Optional ByVal Width As Object = Nothing, Optional ByVal Height As Object = Nothing) As Shape
             Dim cls = If(Xl.Missing(ClassType), "OLEObject", CStr(ClassType))
             Dim pre = Text.RegularExpressions.Regex.Replace(cls, "^Forms\.|\.\d+$", ""), n = 1
-            While List().Any(Function(x) String.Equals(x.Name, pre & n, StringComparison.OrdinalIgnoreCase)) : n += 1 : End While
+            While List().Any(Function(x) Named(x, pre & n)) : n += 1 : End While
             Dim s As New Shape(ws, "control", pre & n, Left, Top, Width, Height)
             s.Props("ClassType") = cls
             If Not Xl.Missing(Filename) Then s.Props("Filename") = Filename
@@ -323,33 +298,19 @@ Namespace XlStandIn
 
     ''' <summary>Workbook.Charts: the chart sheets.</summary>
     Public Class ChartList
-        Implements IEnumerable
+        Inherits XlNamed(Of ChartSheet)
         Private ReadOnly wb As Workbook
 
         Public Sub New(ByVal book As Workbook)
-            wb = book
+            wb = book : ErrNo = 9
         End Sub
 
-        Private Function List() As List(Of ChartSheet)
+        Friend Overrides Function List() As List(Of ChartSheet)
             Return wb.m_lstSheets.OfType(Of ChartSheet)().ToList()
         End Function
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List().Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As ChartSheet
-            Get
-                Dim s = If(TypeOf Index Is String, List().FirstOrDefault(Function(x) String.Equals(x.Name, CStr(Index), StringComparison.OrdinalIgnoreCase)), List().ElementAtOrDefault(Convert.ToInt32(Index) - 1))
-                If s Is Nothing Then Throw Xl.Fail(9)
-                Return s
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List().GetEnumerator()
+        Protected Overrides Function Key(ByVal x As ChartSheet) As String
+            Return x.Name
         End Function
 
         ''' <summary>A new chart sheet "ChartN" before the active sheet (or Before/After), made active.</summary>
@@ -384,23 +345,12 @@ Namespace XlStandIn
             Dim t = Convert.ToInt32(Props("SourceType")), src = Xl.Str(Props("Source"))
             If t = 2 Then src = Xl.Str(ws.PageSetup.Props.FirstOrDefault(Function(p) p.Key.Equals("PrintArea", StringComparison.OrdinalIgnoreCase)).Value)
             Dim a = If(t = 4 OrElse (t = 2 AndAlso src <> ""), ws.ToRange(src).m_lstAreas(0), ws.Used())
-            Dim rg As New Range(ws, a), sb As New Text.StringBuilder("<html><head><meta charset=""utf-8""><title>")
+            Dim sb As New Text.StringBuilder("<html><head><meta charset=""utf-8""><title>")
             Dim title = Xl.Str(Props("Title"))
             sb.Append(Net.WebUtility.HtmlEncode(title) & "</title></head><body>" & vbLf)
             If title <> "" Then sb.Append("<h1 align=""center"">" & Net.WebUtility.HtmlEncode(title) & "</h1>" & vbLf)
-            sb.Append("<div id=""" & Net.WebUtility.HtmlEncode(Xl.Str(Props("DivID"))) & """><table border=""1"">" & vbLf)
-            For r = a.R1 To a.R2
-                sb.Append("<tr>")
-                For c = a.C1 To a.C2 : sb.Append("<td>" & Net.WebUtility.HtmlEncode(rg.Display(r, c)) & "</td>") : Next
-                sb.Append("</tr>" & vbLf)
-            Next
-            sb.Append("</table></div></body></html>" & vbLf)
-            Dim f = Xl.Str(Props("Filename"))
-            Try
-                IO.File.WriteAllText(If(IO.File.Exists(f) OrElse Not f.Contains("\") OrElse Not IO.Directory.Exists(Xl.Folder(f.Replace("\"c, "/"c))), f, f.Replace("\"c, "/"c)), sb.ToString(), New Text.UTF8Encoding(False))
-            Catch ex As Exception
-                Throw Xl.Fail()
-            End Try
+            sb.Append("<div id=""" & Net.WebUtility.HtmlEncode(Xl.Str(Props("DivID"))) & """>" & XlFile.HtmlTable(ws, a) & "</div></body></html>" & vbLf)
+            XlFile.WriteText(Xl.Str(Props("Filename")), sb.ToString())
             Props("Publish()") = Xl.Str(Create)
         End Sub
     End Class

@@ -268,33 +268,19 @@ Namespace XlStandIn
 
     ''' <summary>Worksheet.QueryTables.</summary>
     Public Class QueryTables
-        Implements IEnumerable
+        Inherits XlNamed(Of QueryTable)
         Private ReadOnly ws As Worksheet
 
         Public Sub New(ByVal sheet As Worksheet)
             ws = sheet
         End Sub
 
-        Private Function List() As List(Of QueryTable)
+        Friend Overrides Function List() As List(Of QueryTable)
             Return ws.Objects.OfType(Of QueryTable)().ToList()
         End Function
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List().Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As QueryTable
-            Get
-                Dim q = If(TypeOf Index Is String, List().FirstOrDefault(Function(x) String.Equals(Xl.Str(x.Props("Name")), CStr(Index), StringComparison.OrdinalIgnoreCase)), List().ElementAtOrDefault(Convert.ToInt32(Index) - 1))
-                If q Is Nothing Then Throw Xl.Fail()
-                Return q
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List().GetEnumerator()
+        Protected Overrides Function Key(ByVal x As QueryTable) As String
+            Return Xl.Str(x.Props("Name"))
         End Function
 
         ''' <summary>Add(Connection "TEXT;file" | "URL;address" | "OLEDB;..." | "ODBC;...", Destination on this sheet [, Sql]).</summary>
@@ -302,7 +288,7 @@ Namespace XlStandIn
             Dim d = ws.ToRange(Destination)
             If d.Sheet IsNot ws Then Throw Xl.Fail()
             Dim n = 1
-            While List().Any(Function(x) Xl.Str(x.Props("Name")) = "ExternalData_" & n) : n += 1 : End While
+            While List().Any(Function(x) Key(x) = "ExternalData_" & n) : n += 1 : End While
             Dim q As New QueryTable(ws, "ExternalData_" & n)
             q.Props("Connection") = If(TypeOf Connection Is Array, String.Concat(DirectCast(Connection, Array).Cast(Of Object)()), Connection)
             q.Props("Destination") = New Range(ws, New Area(d.Row, d.Column, d.Row, d.Column))

@@ -838,23 +838,13 @@ Namespace XlStandIn
 
     ''' <summary>Range.Areas.</summary>
     Public Class AreaList
-        Implements IEnumerable
+        Inherits XlItems(Of Range)
         Private ReadOnly r As Range
         Public Sub New(ByVal rng As Range)
             r = rng
         End Sub
-        Public ReadOnly Property Count As Integer
-            Get
-                Return r.m_lstAreas.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Range
-            Get
-                Return New Range(r.Sheet, r.m_lstAreas(Convert.ToInt32(Index) - 1))
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return r.m_lstAreas.Select(Function(a) New Range(r.Sheet, a)).ToList().GetEnumerator()
+        Friend Overrides Function List() As List(Of Range)
+            Return r.m_lstAreas.Select(Function(a) New Range(r.Sheet, a)).ToList()
         End Function
     End Class
 

@@ -4,36 +4,25 @@ Namespace XlStandIn
 
     ''' <summary>Application.Workbooks.</summary>
     Public Class Workbooks
-        Implements IEnumerable
+        Inherits XlNamed(Of Workbook)
         Friend ReadOnly App As Application
         Friend ReadOnly m_lstBooks As New List(Of Workbook)
 
         Public Sub New(ByVal objApp As Application)
-            App = objApp
+            App = objApp : ErrNo = 9
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_lstBooks.Count
-            End Get
-        End Property
+        Friend Overrides Function List() As List(Of Workbook)
+            Return m_lstBooks.ToList()
+        End Function
 
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Workbook
-            Get
-                If TypeOf Index Is String Then
-                    Dim s = CStr(Index)
-                    Dim wb = m_lstBooks.FirstOrDefault(Function(b) String.Equals(b.Name, s, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(IO.Path.GetFileNameWithoutExtension(b.Name), s, StringComparison.OrdinalIgnoreCase))
-                    If wb Is Nothing Then Throw Xl.Fail(9)
-                    Return wb
-                End If
-                Dim i = Convert.ToInt32(Index)
-                If i < 1 OrElse i > m_lstBooks.Count Then Throw Xl.Fail(9)
-                Return m_lstBooks(i - 1)
-            End Get
-        End Property
+        Protected Overrides Function Key(ByVal x As Workbook) As String
+            Return x.Name
+        End Function
 
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return m_lstBooks.ToList().GetEnumerator()
+        ''' <summary>A book is named with or without its extension.</summary>
+        Protected Overrides Function Named(ByVal x As Workbook, ByVal s As String) As Boolean
+            Return MyBase.Named(x, s) OrElse String.Equals(IO.Path.GetFileNameWithoutExtension(x.Name), s, StringComparison.OrdinalIgnoreCase)
         End Function
 
         Friend Function AddEmpty() As Workbook
@@ -261,22 +250,16 @@ Namespace XlStandIn
 
     ''' <summary>Workbook.Worksheets (worksheets only) and Workbook.Sheets (all sheets).</summary>
     Public Class Sheets
-        Implements IEnumerable
+        Inherits XlList(Of SheetBase)
         Private ReadOnly wb As Workbook, blnWork As Boolean
 
         Public Sub New(ByVal book As Workbook, ByVal blnWorksheets As Boolean)
             wb = book : blnWork = blnWorksheets
         End Sub
 
-        Private Function List() As List(Of SheetBase)
+        Friend Overrides Function List() As List(Of SheetBase)
             Return If(blnWork, wb.m_lstSheets.Where(Function(s) TypeOf s Is Worksheet).ToList(), wb.m_lstSheets.ToList())
         End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List().Count
-            End Get
-        End Property
 
         Public ReadOnly Property Parent As Workbook
             Get
@@ -300,10 +283,6 @@ Namespace XlStandIn
                 Return l(i - 1)
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List().GetEnumerator()
-        End Function
 
         ''' <summary>New worksheet(s) before the active sheet (or Before/After), the (last) new one made active.</summary>
         Public Function Add(Optional ByVal Before As Object = Nothing, Optional ByVal After As Object = Nothing, Optional ByVal Count As Object = Nothing, Optional ByVal Type As Object = Nothing) As Object
@@ -350,25 +329,20 @@ Namespace XlStandIn
     End Class
 
     Public Class WindowList
-        Implements IEnumerable
+        Inherits XlList(Of Window)
         Private ReadOnly l As List(Of Window)
         Public Sub New(ByVal lst As List(Of Window))
             l = lst
         End Sub
-        Public ReadOnly Property Count As Integer
-            Get
-                Return l.Count
-            End Get
-        End Property
+        Friend Overrides Function List() As List(Of Window)
+            Return l
+        End Function
         Default Public ReadOnly Property Item(ByVal Index As Object) As Window
             Get
                 If TypeOf Index Is String OrElse Convert.ToInt32(Index) = 1 Then Return l(0)
                 Throw Xl.Fail(9)
             End Get
         End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return l.GetEnumerator()
-        End Function
     End Class
 
 End Namespace

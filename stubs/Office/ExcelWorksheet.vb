@@ -539,26 +539,13 @@ Namespace XlStandIn
 
     ''' <summary>Worksheet.Comments: the cells that carry a comment.</summary>
     Public Class CommentList
-        Implements IEnumerable
+        Inherits XlItems(Of Comment)
         Private ReadOnly ws As Worksheet
         Public Sub New(ByVal sheet As Worksheet)
             ws = sheet
         End Sub
-        Private Function All() As List(Of Comment)
+        Friend Overrides Function List() As List(Of Comment)
             Return ws.Store.Where(Function(p) p.Value.Fmt("comment") IsNot Nothing).OrderBy(Function(p) p.Key).Select(Function(p) New Comment(New Range(ws, New Area(CInt(p.Key >> 10), CInt(p.Key And 1023), CInt(p.Key >> 10), CInt(p.Key And 1023))))).ToList()
-        End Function
-        Public ReadOnly Property Count As Integer
-            Get
-                Return All().Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Comment
-            Get
-                Return All()(Convert.ToInt32(Index) - 1)
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return All().GetEnumerator()
         End Function
     End Class
 

@@ -1,6 +1,6 @@
 ' Stand-in, not the real program: Microsoft Excel and Word are host programs that cannot run here.
-' This file keeps the table of running stand-in instances and the GetObject that the library's
-' unqualified calls bind to (namespace GardeVel), since Mono's own GetObject always fails with no path.
+' This file keeps the table of running stand-in instances, the plain window both show while Visible, and the
+' GetObject that the library's unqualified calls bind to (namespace GardeVel), since Mono's own GetObject always fails with no path.
 
 Namespace OfficeStandIn
 
@@ -29,6 +29,41 @@ Namespace OfficeStandIn
             Return Nothing
         End Function
     End Module
+
+    ''' <summary>The plain window an application shows while Visible: titled when shown, filled then and every half second.</summary>
+    Public MustInherit Class AppWindow
+        Inherits Windows.Forms.Form
+        Private ReadOnly tm As New Windows.Forms.Timer With {.Interval = 500}
+
+        Protected Sub New(ByVal h As Integer)
+            Width = 640 : Height = h
+            AddHandler tm.Tick, Sub() Fill()
+            tm.Start()
+        End Sub
+
+        Friend MustOverride Function Title() As String
+        Friend MustOverride Sub Fill()
+
+        ''' <summary>Application.Visible: makes the window when there is none, then shows or hides it; window errors are ignored.</summary>
+        Friend Shared Sub Display(Of T As AppWindow)(ByRef frm As T, ByVal value As Boolean, ByVal make As Func(Of T))
+            Try
+                If value Then
+                    If frm Is Nothing OrElse frm.IsDisposed Then frm = make()
+                    frm.Text = frm.Title()
+                    frm.Show()
+                    frm.Fill()
+                ElseIf frm IsNot Nothing AndAlso Not frm.IsDisposed Then
+                    frm.Hide()
+                End If
+            Catch ex As Exception
+            End Try
+        End Sub
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then tm.Dispose()
+            MyBase.Dispose(disposing)
+        End Sub
+    End Class
 
 End Namespace
 

@@ -7,7 +7,7 @@ Namespace WdStandIn
     <ProgId("Word.Application")>
     Public Class Application
         Private m_blnVisible As Boolean
-        Private m_frm As WinForms.Form
+        Private m_frm As WdForm
         Friend m_objActive As Document
         Public ReadOnly Property Documents As Documents
 
@@ -30,24 +30,7 @@ Namespace WdStandIn
             End Get
             Set(ByVal value As Boolean)
                 m_blnVisible = value
-                Try
-                    If value AndAlso (m_frm Is Nothing OrElse m_frm.IsDisposed) Then
-                        m_frm = New WinForms.Form With {.Text = "Microsoft Word", .Width = 640, .Height = 480}
-                        Dim txt As New WinForms.TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = WinForms.ScrollBars.Both, .Dock = WinForms.DockStyle.Fill}
-                        m_frm.Controls.Add(txt)
-                        Dim tmr As New WinForms.Timer With {.Interval = 500}
-                        Dim show = Sub()
-                                       Dim s = If(m_objActive Is Nothing, "", m_objActive.ShownText())
-                                       If txt.Text <> s Then txt.Text = s
-                                   End Sub
-                        AddHandler tmr.Tick, Sub() show()
-                        AddHandler m_frm.FormClosed, Sub() tmr.Dispose()
-                        tmr.Start()
-                        show()
-                    End If
-                    If m_frm IsNot Nothing AndAlso Not m_frm.IsDisposed Then m_frm.Visible = value
-                Catch
-                End Try
+                OfficeStandIn.AppWindow.Display(m_frm, value, Function() New WdForm(Me))
             End Set
         End Property
 
@@ -62,6 +45,28 @@ Namespace WdStandIn
             End Try
             m_blnVisible = False
             OfficeStandIn.Running.Ended(Me)
+        End Sub
+    End Class
+
+    ''' <summary>The window shown while Visible: the active document's text.</summary>
+    Friend Class WdForm
+        Inherits OfficeStandIn.AppWindow
+        Private ReadOnly app As Application
+        Private ReadOnly txt As New WinForms.TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = WinForms.ScrollBars.Both, .Dock = WinForms.DockStyle.Fill}
+
+        Public Sub New(ByVal a As Application)
+            MyBase.New(480)
+            app = a
+            Controls.Add(txt)
+        End Sub
+
+        Friend Overrides Function Title() As String
+            Return "Microsoft Word"
+        End Function
+
+        Friend Overrides Sub Fill()
+            Dim s = If(app.m_objActive Is Nothing, "", app.m_objActive.ShownText())
+            If txt.Text <> s Then txt.Text = s
         End Sub
     End Class
 
