@@ -83,14 +83,16 @@ Partial Public Class Excel
                                 objTempCells = GetCommentCells(objSheet)
                                 For Each objCell In objTempCells
                                     strOldFormula = objCell.Comment.Text
-                                    strNewFormula = Replace(strOldFormula, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
-                                    objCell.Comment.Text(strNewFormula)
-                                    objCell.Comment.Shape.TextFrame.Characters.Font.Bold = False
-                                    If blnFirstRun Then
-                                        ReDim Preserve objCells(intCount)
-                                        objCells(intCount) = objSheet.Name & "!" & objCell.Address
+                                    If InStr(1, strOldFormula, strTextToFind, IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text)) Then
+                                        strNewFormula = Replace(strOldFormula, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
+                                        objCell.Comment.Text(strNewFormula)
+                                        objCell.Comment.Shape.TextFrame.Characters.Font.Bold = False
+                                        If blnFirstRun Then
+                                            ReDim Preserve objCells(intCount)
+                                            objCells(intCount) = objSheet.Name & "!" & objCell.Address
+                                        End If
+                                        intCount = intCount + 1
                                     End If
-                                    intCount = intCount + 1
                                 Next
                             End If
                         End If

@@ -140,7 +140,7 @@ errhandler:
         End If
 
         'Login if not already
-        If objExcel.MailSession Is Nothing Then
+        If IsDBNull(objExcel.MailSession) OrElse objExcel.MailSession Is Nothing Then
             objExcel.MailLogon(strUsername, strPassword, False)
         End If
 

@@ -138,6 +138,10 @@ Public Class EditTests
         a = New Object() {}
         Assert.Equal(2, OnUi(Function() XL.FindInRangeAndReplace("B12:C12", "Alex", "Ann", a, False, CD.xloComments)))
         Assert.Contains("comment=Ann Sample:\nMovie titles.", F(Book(), "B12"))
+        a = New Object() {}
+        Assert.Equal(1, OnUi(Function() XL.FindInWorkbookAndReplace("Movie", "Film", a, False, CD.xloComments)))
+        Assert.Equal("Sheet1!$B$12", Arr(a))
+        Assert.Contains("comment=Ann Sample:\nFilm titles.", F(Book(), "B12"))
     End Sub
 
     <Fact>

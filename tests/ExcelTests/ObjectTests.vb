@@ -287,6 +287,9 @@ Public Class ObjectTests
     Public Sub MailAndAutoMacrosAreRecorded()
         OpenBook("sample2.xls")
         Assert.Equal(1S, OnUi(Function() XL.EmailWorkbook("me", "pw", "you@example.invalid", "Report")))
+        Dim app As Object = Nothing
+        OnUi(Sub() XL.GetExcelObject(app))
+        Assert.Equal("me", app.Mail.Props("MailLogon()"))
         Assert.Equal(1S, OnUi(Function() XL.RunWorkbookAutoMacro(Excel.MacroType.xloAutoOpen)))
         Dim b = SavedBook()
         Assert.Contains("SendMail=you@example.invalid,Report", b)
