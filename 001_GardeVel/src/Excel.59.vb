@@ -161,7 +161,7 @@ ErrHandler:
                             i = i + 1
                             ' Stop at the sheet limit or the requested end so the scan cannot run
                             ' off the range.
-                            If i = MAX_ROWS OrElse i >= intEndRow Then Exit Do
+                            If i = MAX_ROWS OrElse i >= intEndRow Then Return 1
                         End If
                     Loop
                 End If

@@ -96,6 +96,11 @@ INSERT INTO Orders VALUES (10304, 'BLUEB', 5, '2001-09-12 00:00:00', 12.35);
 INSERT INTO Orders VALUES (10305, 'CEDAR', 1, '2001-09-15 00:00:00', 47.70);
 INSERT INTO Orders VALUES (10306, 'DELTA', 2, '2001-09-19 00:00:00', 66.19);
 INSERT INTO Orders VALUES (10307, 'EAGLE', 3, '2001-09-24 00:00:00', 105.35);
+-- Orders 10308-11077, so that the reports list 830 orders: customers and employees in turn, freights 0.50-120.02.
+WITH RECURSIVE n(i) AS (SELECT 10308 UNION ALL SELECT i + 1 FROM n WHERE i < 11077)
+INSERT INTO Orders SELECT i, c.CustomerID, (i - 10248) % 5 + 1, datetime('2001-09-24', '+' || ((i - 10307) * 3) || ' days'),
+    (i * i * 31 % 11953 + 50) / 100.0
+FROM n JOIN (SELECT CustomerID, row_number() OVER (ORDER BY CustomerID) - 1 AS k FROM Customers) c ON c.k = (i - 10248) % 8;
 CREATE TABLE Sales (Office TEXT, Region TEXT, Sales DOUBLE);
 INSERT INTO Sales VALUES ('Boston', 'North', 1000);
 INSERT INTO Sales VALUES ('Chicago', 'North', 4500);

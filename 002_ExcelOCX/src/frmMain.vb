@@ -434,13 +434,13 @@ Public Class frmMain
             iRet = oExcel.SetBorder("A" & o(i) & ":F" & o(i), GardeVel.Excel.BorderType.LeftRightBorder, RGB(0, 0, 255), GardeVel.Excel.LineStyleType.ContinuousBorder)
         Next i
         iRet = oExcel.InsertCounts(2, GardeVel.Excel.ColType.values_col, TotalRows, True)
-        iRet = oExcel.InsertSums(2, GardeVel.Excel.ColType.values5_col, TotalRows)
         ' nAvgs, nMins, nMaxs and nStDevs come back as lists of cell ranges. The loops below pass
         ' each one to SetBorder and SetFontStyle.
         iRet = oExcel.InsertAverages(2, GardeVel.Excel.ColType.values5_col, TotalRows, True, , , , , 2, , nAvgs)
         iRet = oExcel.InsertMins(2, GardeVel.Excel.ColType.values5_col, TotalRows, True, , , , , 4, , nMins)
         iRet = oExcel.InsertMaxs(2, GardeVel.Excel.ColType.values5_col, TotalRows, True, , , , , 6, , nMaxs)
         iRet = oExcel.InsertStandardDeviations(2, GardeVel.Excel.ColType.values5_col, TotalRows, True, , , 8, nStDevs, False)
+        iRet = oExcel.InsertSums(2, GardeVel.Excel.ColType.values5_col, TotalRows)
 
         For i = 0 To UBound(nAvgs)
             iRet = oExcel.SetBorder(nAvgs(i), GardeVel.Excel.BorderType.LeftRightBorder, RGB(255, 0, 0), GardeVel.Excel.LineStyleType.ContinuousBorder)

@@ -38,15 +38,25 @@ Public Class ProgramTests
         Assert.False(OnUi(Function() XL.IsExcelUp()))
     End Sub
 
-    ''' <summary>A cell's content in the saved workbook text (sheet matched ignoring case), or Nothing.</summary>
-    Private Shared Function CellOf(ByVal strBook As String, ByVal strSheet As String, ByVal strAddr As String) As String
+    ''' <summary>A cell's line in the saved workbook text split at tabs (sheet matched ignoring case), or Nothing.</summary>
+    Private Shared Function CellLine(ByVal strBook As String, ByVal strSheet As String, ByVal strAddr As String) As String()
         Dim inSheet = False
         For Each l In strBook.Split(CChar(vbLf))
             Dim t = l.Split(CChar(vbTab))
             If t(0) = "sheet" OrElse t(0) = "chartsheet" Then inSheet = String.Equals(t(1), strSheet, StringComparison.OrdinalIgnoreCase)
-            If inSheet AndAlso t(0) = "cell" AndAlso t(1) = strAddr Then Return t(3)
+            If inSheet AndAlso t(0) = "cell" AndAlso t(1) = strAddr Then Return t
         Next
         Return Nothing
+    End Function
+
+    ''' <summary>A cell's content in the saved workbook text, or Nothing.</summary>
+    Private Shared Function CellOf(ByVal strBook As String, ByVal strSheet As String, ByVal strAddr As String) As String
+        Return CellLine(strBook, strSheet, strAddr)?(3)
+    End Function
+
+    ''' <summary>Cells' contents as numbers rounded to cents.</summary>
+    Private Shared Function Figures(ByVal strBook As String, ParamArray strAddr() As String) As Double()
+        Return strAddr.Select(Function(a) Math.Round(Val(CellOf(strBook, "sheet1", a)), 2)).ToArray()
     End Function
 
     Private Shared Function Text(ByVal strName As String) As String
@@ -225,11 +235,24 @@ Public Class ProgramTests
         Assert.Contains("Document created.", s)
         Assert.DoesNotContain("Unable to create document.", s)
         Assert.Empty(Click(frm, 20))
-        Assert.Equal("CompanyName", CellOf(SavedBook(), "sheet1", "A1"))
+        b = SavedBook()
+        Assert.Equal("CompanyName", CellOf(b, "sheet1", "A1"))
+        ' Blue Bay Traders' 56 orders over 65 stand in rows 2-57: sum right under them, then count, average, min, max, deviation.
+        Assert.Equal({5253.37, 56, 93.81, 66.89, 146.82}, Figures(b, "F58", "B59", "H59", "J59", "L59"))
+        Assert.Equal("=STDEV(F2:F57)", CellOf(b, "sheet1", "N59"))
+        ' The last company, Ivory Coast Cafe, rows 366-422; only data rows are grouped.
+        Assert.Equal({5274.08, 57, 92.53, 66.47, 139.73}, Figures(b, "F423", "B424", "H424", "J424", "L424"))
+        Assert.Equal(422, b.Split(CChar(vbLf)).Where(Function(l) l.StartsWith("row" & vbTab) AndAlso l.Contains("outline=")).Max(Function(l) CInt(l.Split(CChar(vbTab))(1))))
         Assert.Empty(Click(frm, 21))
         Assert.Equal("Emp Tot", CellOf(SavedBook(), "sheet1", "G1"))
         Assert.Empty(Click(frm, 22))
-        Assert.Equal("Key:", CellOf(SavedBook(), "sheet1", "H1"))
+        b = SavedBook()
+        Assert.Equal("Key:", CellOf(b, "sheet1", "H1"))
+        ' Of all 830 orders (rows 2-831), the lowest freight gets the blue fill, the highest the blue font.
+        Assert.Equal({0.51, 147.85}, Figures(b, "F553", "F626"))
+        Assert.Contains("interior=16711680", CellLine(b, "sheet1", "F553"))
+        Assert.Contains("color=16711680", CellLine(b, "sheet1", "F626"))
+        Assert.Equal(1, b.Split(CChar(vbLf)).Count(Function(l) l.StartsWith("cell" & vbTab & "F") AndAlso l.Contains("interior=16711680")))
         Assert.Contains("Max Cells", MessagesSince(m))
         Dim failed = Click(frm, 23, 19)
         Assert.Contains("My HTML File", Text("file.htm"))
