@@ -323,6 +323,7 @@ ForceValuesErr:
 
 		strRange2 = Trim(strRange)
 		strRange2 = Replace(strRange2, " ", "", 1, -1, CompareMethod.Text)
+		strRange2 = Replace(strRange2, "$", "", 1, -1, CompareMethod.Text)
 
 		intIdx = InStr(1, strRange2, ":", CompareMethod.Text)
 

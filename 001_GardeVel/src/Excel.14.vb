@@ -217,7 +217,8 @@ Partial Public Class Excel
 
                     Case 2
 
-                        For intConditionNumber = 1 To 2
+                        ' Deleting shifts the later conditions down, so the loop runs from the last.
+                        For intConditionNumber = 2 To 1 Step -1
                             If objRange.FormatConditions(intConditionNumber).Formula1 Like strRNumberFormulaA1 Then
                                 objRange.FormatConditions(intConditionNumber).Delete()
                             End If
@@ -225,7 +226,7 @@ Partial Public Class Excel
 
                     Case 3
 
-                        For intConditionNumber = 1 To 3
+                        For intConditionNumber = 3 To 1 Step -1
                             If objRange.FormatConditions(intConditionNumber).Formula1 Like strRNumberFormulaA1 Then
                                 objRange.FormatConditions(intConditionNumber).Delete()
                             End If

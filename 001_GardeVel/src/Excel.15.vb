@@ -36,6 +36,8 @@ Partial Public Class Excel
         Dim shtTmp
         ' Names are read before this add, so the temporary sheet is never sorted.
         shtTmp = objWorkbook.Worksheets.Add()
+        ' Text format keeps names such as "001" as they are written.
+        shtTmp.Columns(1).NumberFormat = "@"
 
         For intLoopSheets = 0 To intSheetCount - 1
             shtTmp.Cells(intLoopSheets + 1, 1).Value = strSheets(intLoopSheets + 1)

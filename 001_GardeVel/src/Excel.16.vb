@@ -103,6 +103,11 @@ Partial Public Class Excel
             .Refresh(BackgroundQuery:=False)
         End With
         qt = Nothing
+        ' An address that cannot be reached, or a query that fails, leaves Err set.
+        If Err.Number <> 0 Then
+            URLtoExcel = -3
+            Exit Function
+        End If
 
         URLtoExcel = 1
     End Function

@@ -124,21 +124,22 @@ Partial Public Class Excel
                         'x17May14 - Code adjusted since Replace() in VB works differently from ObjectXVB
                         If objWorksheet.Comments.Count <> 0 Then
                             objComments = GetCommentCells(objWorksheet)
-                            ' Every comment is rewritten and listed, whether or not it contains
-                            ' strTextToFind. Replace leaves a comment unchanged when the text is
-                            ' absent.
+                            ' Only comments that contain strTextToFind are rewritten and listed,
+                            ' as in the replace-all branch.
                             For Each objCell In objComments
                                 strCurCommentText = objCell.Comment.Text
-                                strNewCommentText = Replace(strCurCommentText, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
+                                If InStr(1, strCurCommentText, strTextToFind, IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text)) Then
+                                    strNewCommentText = Replace(strCurCommentText, strTextToFind, strReplaceWithText, Compare:=IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text))
 
-                                objCell.Comment.Text(strNewCommentText)
-                                objCell.Comment.Shape.TextFrame.Characters.Font.Bold = False
+                                    objCell.Comment.Text(strNewCommentText)
+                                    objCell.Comment.Shape.TextFrame.Characters.Font.Bold = False
 
-                                If blnAllGood Then 'x1Apr12 vb
-                                    ReDim Preserve objCells(iRows) 'x1Apr12 av
-                                    objCells(iRows) = objCell.Address
+                                    If blnAllGood Then 'x1Apr12 vb
+                                        ReDim Preserve objCells(iRows) 'x1Apr12 av
+                                        objCells(iRows) = objCell.Address
+                                    End If
+                                    iRows += 1
                                 End If
-                                iRows += 1
                             Next
                         End If
                     End If

@@ -63,6 +63,9 @@ Partial Public Class Excel
             Exit Function
         End If
 
+        ' With offset 0 the result replaces a value inside its own group range, where a formula
+        ' would refer to itself, so the value is written instead.
+        If intOffset = 0 Then blnUseFormula = False
         ' From here any error jumps to ERRLINE and returns -4. Cells already written stay as they
         ' are.
         On Error GoTo ERRLINE
@@ -108,7 +111,7 @@ Partial Public Class Excel
                     ' across every group.
                     strAvgTotEndRange = strAvgEndRange
                     ' The average goes in the last row of the group, intOffset columns right of
-                    ' the averaged column. With intOffset 0 it overwrites that row's value.
+                    ' the averaged column.
                     objWorksheet.Cells(i - 1, intAvgCol + intOffset).Value = "=AVERAGE(" & strAvgStartRange & ":" & strAvgEndRange & ")"
                 Else
                     'We want to insert static values
@@ -220,6 +223,8 @@ ERRLINE:
     ''' if Excel is not up and -3 for a column outside 1 to 256.
     ''' </summary>
     Public Function InsertColumn(ByVal intCol As GardeVel.Excel.ColType) As Short
+        On Error Resume Next
+
         'Check if Excel is up
         If IsExcelUp() <> True Then
             'Excel isn't up

@@ -187,6 +187,9 @@ CountsError:
             Exit Function
         End If
 
+        ' With offset 0 the result replaces a value inside its own group range, where a formula
+        ' would refer to itself, so the value is written instead.
+        If intOffset = 0 Then blnUseFormula = False
         On Error GoTo CountsError
 
         'Get the function here to speed up

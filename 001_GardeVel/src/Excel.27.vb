@@ -190,6 +190,7 @@ ExitFunction:
 
         'Be sure the array variable is of the expected type.
         If VarType(objArray).ToString() <> "Object" Then
+            FileClose(intFileBuffer)
             Return -2
         End If
 

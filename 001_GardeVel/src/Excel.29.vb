@@ -64,6 +64,9 @@ Partial Public Class Excel
             Exit Function
         End If
 
+        ' With offset 0 the result replaces a value inside its own group range, where a formula
+        ' would refer to itself, so the value is written instead.
+        If intOffset = 0 Then blnUseFormula = False
         ' from here call Excel but prepare to respond on error
         On Error GoTo Err_Renamed
 

@@ -33,8 +33,8 @@ Partial Public Class Excel
 		Dim objType As Integer
 		Dim blnIsValid As Boolean
 
-		' After this, every error continues at the next line. Only the Activate check below reads
-		' Err, so -1 and -2 are the only failures this function reports.
+		' After this, every error continues at the next line. Err is read after Activate (-2) and
+		' after the rename (-3).
 		On Error Resume Next		' ignore errors, return as values
 
 		'=====================================================================================================================
@@ -86,10 +86,16 @@ Partial Public Class Excel
 			WSRef.Name = strNewName						' Change name of sheet
 		Else											' Name is invalid
 			' This branch stores the sheet in the class-level objWorksheet. Later calls that
-			' default to objWorksheet then act on this sheet.
-			objWorksheet = objWorkbook.Worksheets (objWSheet)
+			' default to objWorksheet then act on this sheet. A sheet object is stored as it is,
+			' and with no sheet given the current one is renamed.
+			If VarType(objWSheet) <> vbObject Then
+				objWorksheet = objWorkbook.Worksheets (objWSheet)
+			ElseIf Not objWSheet Is Nothing Then
+				objWorksheet = objWSheet
+			End If
 			objWorksheet.Name = strNewName				' Change name of sheet
 		End If
+		If Err.Number <> 0 Then NameWorksheet = -3 : Exit Function	' No such sheet, or the name is taken
 
 		' AppActivate finds the window by its title, which is why the application Caption is
 		' passed.
@@ -220,7 +226,7 @@ Partial Public Class Excel
 		End If
 
 		' Nothing means "use objWorksheet as it stands".
-		If objWSheet = Nothing Then
+		If objWSheet Is Nothing Then
 			blnIsValid = False
 		Else
 			intVarType = VarType(objWSheet)				' Type parameter passed
@@ -237,13 +243,15 @@ Partial Public Class Excel
 					Else
 						blnIsValid = False
 					End If
+				Case vbObject								' ..by object
+					blnIsValid = True
 				Case Else
 					blnIsValid = False
 			End Select
 		End If
 
 		If blnIsValid Then
-			WSRef = objWorkbook.Worksheets (objWSheet)
+			WSRef = If(intVarType = vbObject, objWSheet, objWorkbook.Worksheets (objWSheet))
 			' -1 is xlSheetVisible. It also reveals a sheet set to xlSheetVeryHidden.
 			WSRef.Visible = -1
 		Else											' active worksheet is assumed
@@ -390,7 +398,7 @@ Partial Public Class Excel
 		On Error GoTo Unprotect_Err		' ignore errors, return as values
 
 		' Nothing means the sheet currently active in objWorkbook.
-		If objWSheet = Nothing Then
+		If objWSheet Is Nothing Then
 			blnIsValid = False
 		Else
 			intVarType = VarType(objWSheet)				' Type parameter passed
@@ -407,13 +415,15 @@ Partial Public Class Excel
 					Else
 						blnIsValid = False
 					End If
+				Case vbObject								' ..by object
+					blnIsValid = True
 				Case Else
 					blnIsValid = False
 			End Select
 		End If
 
 		If blnIsValid Then
-			WSRef = objWorkbook.Worksheets (objWSheet)
+			WSRef = If(intVarType = vbObject, objWSheet, objWorkbook.Worksheets (objWSheet))
 			' With an empty password, Unprotect is called without the Password argument.
 			If Len (strPassword) <> 0 Then
 				WSRef.Unprotect (Password:=strPassword)
@@ -481,7 +491,7 @@ Unprotect_Err:
 		' Don't know whether user wants to unprotect named or active book	
 		On Error GoTo Unprotect_Err		' ignore errors, return as values
 
-		If objWBook = Nothing Then
+		If objWBook Is Nothing Then
 			blnIsValid = False
 		Else
 			intVarType = VarType(objWBook)				' Type parameter passed
@@ -498,6 +508,8 @@ Unprotect_Err:
 					Else
 						blnIsValid = False
 					End If
+				Case vbObject								' ..by object
+					blnIsValid = True
 				Case Else
 					blnIsValid = False
 			End Select
@@ -506,7 +518,7 @@ Unprotect_Err:
 		If blnIsValid Then
 			' The argument is resolved against all open workbooks in objExcel, not only
 			' objWorkbook. An index is a position among the open workbooks.
-			WSRef = objExcel.Workbooks (objWBook)
+			WSRef = If(intVarType = vbObject, objWBook, objExcel.Workbooks (objWBook))
 			If Len (strPassword) <> 0 Then
 				WSRef.Unprotect (Password:=strPassword)
 			Else

@@ -63,6 +63,9 @@ Partial Public Class Excel
 		End If
 		
 		
+		' With offset 0 the result replaces a value inside its own group range, where a formula
+		' would refer to itself, so the value is written instead.
+		If intOffset = 0 Then blnUseFormula = False
 		' Get into Excel...
 		On Error GoTo BadObjectType
 		' scope

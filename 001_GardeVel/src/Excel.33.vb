@@ -15,7 +15,7 @@ Partial Public Class Excel
     ''' !Unchecked the code, unknown results is possible!
     ''' Insert Hyperlinks into Excel wrokbook from array.
     ''' </summary>
-    ''' <param name="objArray">Array of Links to input into worksheet. Array dimensions 3 columns by 1 row or more: (0) hyperlink address, (1) optional text to display, (2) optional screen tip</param>
+    ''' <param name="objArray">Array of Links to input into worksheet. Array dimensions 3 columns by 1 row or more: (0) hyperlink address, (1) optional screen tip, (2) optional text to display</param>
     ''' <param name="intRow">The row number for insertion of the first array row</param>
     ''' <param name="intCol">The column number for the insertion of the first array column</param>
     ''' <returns>
@@ -263,9 +263,9 @@ NextRow:
 
         Next i
 
-        ' VarType of a String array is Array (8192) plus String (8), which gives 8200, so only a
-        ' String array takes this branch. Any other argument falls to the single-item test below.
-        If VarType(objSelectItems).ToString = "8200" Then
+        ' An array of items (String or Object) takes this branch. Any other argument falls to the
+        ' single-item test below.
+        If IsArray(objSelectItems) Then
             'Search Array for Items to be Selected
             Dim j As Integer
             ' Starts at 0, so the selection array is expected to be zero-based.

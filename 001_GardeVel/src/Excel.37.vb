@@ -127,6 +127,7 @@ ListToExcelErr:
     End Function
 	
     Function MoveRange(ByVal strSourceRange As String, ByVal strTargetRange As String, Optional ByVal intPasteType As GardeVel.Excel.PasteType = GardeVel.Excel.PasteType.xloPasteAll, Optional ByVal intPasteSpecialOperation As GardeVel.Excel.PasteSpecialOperation = GardeVel.Excel.PasteSpecialOperation.xloPasteSpecialOperationNone, Optional ByVal blnSkipBlanks As Boolean = False, Optional ByVal blnTranspose As Boolean = False, Optional ByVal objPasteToWorksheet As Object = Nothing) As Short
+        On Error Resume Next
         If Not IsExcelUp() Then
             MoveRange = -1
             Exit Function
@@ -143,8 +144,15 @@ ListToExcelErr:
         Else
             objWorkbook.Sheets(objPasteToWorksheet).range(strTargetRange).PasteSpecial(intPasteType, intPasteSpecialOperation, blnSkipBlanks, blnTranspose)
         End If
-        ' Clearing the source after pasting turns the copy into a move.
-        objWorksheet.Range(strSourceRange).ClearContents()
+        ' Clearing the source after pasting turns the copy into a move. On the same sheet the source
+        ' cells the paste has just filled keep the moved data.
+        Dim objSource As Object = objWorksheet.Range(strSourceRange)
+        Dim objPasted As Object = objWorksheet.Range(strTargetRange).Cells(1, 1).Resize(IIf(blnTranspose, objSource.Columns.Count, objSource.Rows.Count), IIf(blnTranspose, objSource.Rows.Count, objSource.Columns.Count))
+        Dim objCell As Object
+        For Each objCell In objSource
+            If objPasteToWorksheet = Nothing AndAlso Not objExcel.Intersect(objCell, objPasted) Is Nothing Then Continue For
+            objCell.ClearContents()
+        Next
         If Err.Number Then
             MoveRange = -3
             Exit Function

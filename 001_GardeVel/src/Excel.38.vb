@@ -164,8 +164,8 @@ ListViewToArrayCatch:
         lv.Focus()
         ' Errors while selecting are ignored and the result is still 1.
         On Error Resume Next
-        ' If objSelectItems is a String array
-        If VarType(objSelectItems).ToString = "8200" Then
+        ' If objSelectItems is an array (String or Object)
+        If IsArray(objSelectItems) Then
             For i = 0 To UBound(objSelectItems)
                 For n = 0 To lv.Items.Count - 1
                     ' Option Compare Text makes the match case-insensitive, and only the first

@@ -83,9 +83,9 @@ ErrorHandler:
 
         'Populate rows from the array
         For intRows = LBound(objArray, 1) To UBound(objArray, 1)
-            ' The item text is always read from column 0, whatever the array's lower bound. Rows
+            ' The item text is read from the first column, whatever the array's lower bound. Rows
             ' are appended to any items already in the list.
-            objItem = lv.Items.Add(objArray(intRows, 0))
+            objItem = lv.Items.Add(objArray(intRows, LBound(objArray, 2)))
 
             'Loop through columns in the array and populate listview columns
             For intCols = LBound(objArray, 2) + 1 To UBound(objArray, 2) Step 1
@@ -99,7 +99,7 @@ ErrorHandler:
         lv.Focus()
 
         'Select 'selected' items in listview
-        If VarType(objSelectItems).ToString() = "8200" Then 'assume an array
+        If IsArray(objSelectItems) Then 'an array of items, String or Object
             ' Every item already in the list is searched, not only the added rows. Only the first
             ' item whose text matches each entry is selected.
             For intRows = 0 To UBound(objSelectItems)

@@ -311,17 +311,17 @@ Partial Public Class Excel
 		End If
 		If blnIsName = True Then
 			OWBook = objExcel.Workbooks(objWBook)
-			' With an empty password, Protect is called with no arguments, so no password is set.
+			' With an empty password, Protect is called without one, so no password is set.
 			If Len(strPassword) Then
-				OWBook.Protect(Password:=strPassword)
+				OWBook.Protect(Password:=strPassword, Windows:=True)
 			Else
-				OWBook.Protect()
+				OWBook.Protect(Windows:=True)
 			End If
 		Else
 			If Len(strPassword) Then
-				objWorkbook.Protect(Password:=strPassword)
+				objWorkbook.Protect(Password:=strPassword, Windows:=True)
 			Else
-				objWorkbook.Protect()
+				objWorkbook.Protect(Windows:=True)
 			End If
 		End If
 		' Reached only when Protect raised no error.

@@ -90,15 +90,16 @@ Partial Public Class Excel
 		For lVert = LBound(objArray, 1) To UBound(objArray, 1)
 			strRecord = ""
 			For lHoriz = lYstart To lYend
+				' A quote inside a quoted value is doubled.
 				If blnQuotes Then
-					strRecord = strRecord & Chr(34) & objArray(lVert, lHoriz) & Chr(34) & strDelimiter
+					strRecord = strRecord & Chr(34) & Replace(objArray(lVert, lHoriz) & "", Chr(34), Chr(34) & Chr(34)) & Chr(34) & strDelimiter
 				Else
 					strRecord = strRecord & objArray(lVert, lHoriz) & strDelimiter
 				End If
 			Next
 			' lHoriz now holds the last column index from the loop above.
 			If blnQuotes Then
-				strRecord = strRecord & Chr(34) & objArray(lVert, lHoriz) & Chr(34)
+				strRecord = strRecord & Chr(34) & Replace(objArray(lVert, lHoriz) & "", Chr(34), Chr(34) & Chr(34)) & Chr(34)
 			Else
 				strRecord = strRecord & objArray(lVert, lHoriz)
 			End If
@@ -112,6 +113,7 @@ Partial Public Class Excel
 
 		Exit Function
 ErrHandler:
+		FileClose(lFile)
 		TwoDArrayToTextFile = -2
 
 	End Function

@@ -295,13 +295,14 @@ ADORecordsetToWord_Err:
             intFieldCount = objRecd.Fields.Count - 2
 
             For intCount = 0 To intFieldCount
+                ' A Null field is written empty, and a quote inside a quoted value is doubled.
                 If blnQuotes Then
                     objCBuffer.Append(Chr(34))
-                    objCBuffer.Append(CStr(objRecd(intCount).Value))
+                    objCBuffer.Append(Replace(CStr(objRecd(intCount).Value & ""), Chr(34), Chr(34) & Chr(34)))
                     objCBuffer.Append(Chr(34))
                     objCBuffer.Append(strDelimiter)
                 Else
-                    objCBuffer.Append(CStr(objRecd(intCount).Value))
+                    objCBuffer.Append(CStr(objRecd(intCount).Value & ""))
                     objCBuffer.Append(strDelimiter)
                 End If
             Next intCount
@@ -309,10 +310,10 @@ ADORecordsetToWord_Err:
             ' The last field gets no delimiter, matching the heading row.
             If blnQuotes Then
                 objCBuffer.Append(Chr(34))
-                objCBuffer.Append(CStr(objRecd(intCount).Value))
+                objCBuffer.Append(Replace(CStr(objRecd(intCount).Value & ""), Chr(34), Chr(34) & Chr(34)))
                 objCBuffer.Append(Chr(34))
             Else
-                objCBuffer.Append(CStr(objRecd(intCount).Value))
+                objCBuffer.Append(CStr(objRecd(intCount).Value & ""))
             End If
             PrintLine(intFileNum, objCBuffer.ToString)
             objCBuffer.Length = 0
@@ -328,6 +329,7 @@ ADORecordsetToWord_Err:
         Return 1
 
 ADORecordsetToText_Err:
+        FileClose(intFileNum)
         objCBuffer = Nothing
         If Not (objRecd.BOF And objRecd.EOF) Then objRecd.MoveFirst()
         Return -1

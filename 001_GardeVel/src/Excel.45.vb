@@ -281,15 +281,14 @@ Err_Routine:
         For i = 0 To intTotalRows
             row = objDataTable.Rows(i)
             For c = 0 To intTotalCols - 1
+                ' A DBNull field is written empty, and a quote inside a quoted value is doubled.
                 If blnQuotes Then
                     sb.Append(""""c)
-                    ' CStr fails on a DBNull field, so the call returns -1 and any lines
-                    ' already printed stay in the file.
-                    sb.Append(CStr(row(c)))
+                    sb.Append(Replace(CStr(row(c) & ""), """", """"""))
                     sb.Append(""""c)
                     sb.Append(strDelimiter)
                 Else
-                    sb.Append(CStr(row(c)))
+                    sb.Append(CStr(row(c) & ""))
                     sb.Append(strDelimiter)
                 End If
             Next
@@ -298,10 +297,10 @@ Err_Routine:
                 sb.Append(""""c)
                 ' c is left at intTotalCols by the loop above, so this is the last field of
                 ' the row and gets no delimiter.
-                sb.Append(CStr(row(c)))
+                sb.Append(Replace(CStr(row(c) & ""), """", """"""))
                 sb.Append(""""c)
             Else
-                sb.Append(CStr(row(c)))
+                sb.Append(CStr(row(c) & ""))
             End If
 
             PrintLine(intFile, sb.ToString)
@@ -313,6 +312,7 @@ Err_Routine:
         Return (1)
 
 Err_Routine:
+        FileClose(intFile)
         sb = Nothing
         Return (-1)
 

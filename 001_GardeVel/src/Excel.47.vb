@@ -145,6 +145,8 @@ NextRecord:
         Exit Function
 
 ErrorComp:
+        ' A record still being added must be cancelled before the recordset can be closed.
+        If objRecd.EditMode <> 0 Then objRecd.CancelUpdate()
         'UPGRADE_WARNING: Couldn't resolve default property of object objConn.RollbackTrans. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
         objConn.RollbackTrans()
         'UPGRADE_WARNING: Couldn't resolve default property of object objRecd.Close. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
@@ -195,7 +197,7 @@ ErrorComp:
         If headings Then
             'UPGRADE_WARNING: Couldn't resolve default property of object rs.Fields.Count. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
             For c = 0 To rs.Fields.Count - 1
-                If rs(c).Name <> "$Text" Then
+                If rs(c).Name <> "$Text" And rs(c).Type <> 136 Then 'chapters are skipped, as in the rows
                     'UPGRADE_WARNING: Couldn't resolve default property of object arr(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
                     arr(r, i) = rs(c).Name
                     i = i + 1

@@ -171,10 +171,10 @@ ExportErr:
         Dim intRows As Integer                                                      ' Row size of array
         Dim intCols As Integer                                                      ' Column size of array
 
-        ' Sizes assume lower bounds of 0. For example, an array declared (2,3) writes 3 rows by 4
-        ' columns. A one-dimensional array fails on dimension 2 and returns -4.
-        intRows = UBound(objArray, 1) + 1                                           ' Get row size of array
-        intCols = UBound(objArray, 2) + 1                                           ' Get column size of array
+        ' Sizes count from each lower bound. For example, an array declared (2,3) writes 3 rows by
+        ' 4 columns. A one-dimensional array fails on dimension 2 and returns -4.
+        intRows = UBound(objArray, 1) - LBound(objArray, 1) + 1                     ' Get row size of array
+        intCols = UBound(objArray, 2) - LBound(objArray, 2) + 1                     ' Get column size of array
 
         ' Resize makes the target exactly the array's shape, starting at the top-left cell of
         ' strRange.

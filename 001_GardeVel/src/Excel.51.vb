@@ -92,8 +92,8 @@ Partial Public Class Excel
             Exit Function
         End If
 
-        'make the new worksheet the object worksheet
-        objWorksheet = objWorkbook.ActiveSheet
+        'make the new worksheet the object worksheet (in the workbook it was added to)
+        objWorksheet = If(bWBGiven, objExcel.Workbooks(objWBook).ActiveSheet, objWorkbook.ActiveSheet)
 
         AddWorksheet = 1
     End Function

@@ -150,6 +150,7 @@ Partial Public Class Excel
 		'-2 if can't activate workbook, or
 		'-3 if CheckSpelling method failed.
 		
+		On Error Resume Next
 		If Not IsExcelUp() Then
 			CheckSpelling = -1
 			Exit Function 'Exit Function with error value

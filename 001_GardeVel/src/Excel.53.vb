@@ -16,7 +16,7 @@ Partial Public Class Excel
             ByVal intEndRow As Integer, _
             ByVal intEndCol As ColType, _
             ByVal intCompute As ComputeType, _
-            Optional ByVal dblNumber As Double = 0, _
+            Optional ByVal dblNumber As Object = 0, _
             Optional ByVal blnStopAtEmptyRow As Boolean = False, _
             Optional ByVal blnIgnoreEmptyRow As Boolean = False, _
             Optional ByVal intFunction As FunctionType = FunctionType.xloABS) As Short

@@ -132,7 +132,7 @@ Partial Public Class Excel
 	'  elements e.g. +,-,/,*,exponent,log,sin,tan,...etc.
 
 	' @***************************************************@
-	Public Function ComputeOneDArray(ByRef objArray As Object, ByVal intCompute As ComputeType, ByVal dblNumber As Double, Optional ByVal intFunction As FunctionType = FunctionType.xloABS) As Short
+	Public Function ComputeOneDArray(ByRef objArray As Object, ByVal intCompute As ComputeType, ByVal dblNumber As Object, Optional ByVal intFunction As FunctionType = FunctionType.xloABS) As Short
 		
 		Dim i As Integer
 		Dim L As Integer

@@ -10,7 +10,7 @@ Partial Public Class Excel
     Public Function ComputeThreeDArray( _
         ByRef objArray As Object, _
         ByVal intCompute As ComputeType, _
-        ByVal dblNumber As Double, _
+        ByVal dblNumber As Object, _
         Optional ByVal intFunction As FunctionType = FunctionType.xloABS _
         ) As Short
 
@@ -95,7 +95,7 @@ PROC_ERR:
     Public Function ComputeTwoDArray( _
         ByRef objArray As Object, _
         ByVal intCompute As ComputeType, _
-        ByVal dblNumber As Double, _
+        ByVal dblNumber As Object, _
         Optional ByVal intFunction As FunctionType = FunctionType.xloABS _
         ) As Short
 
@@ -177,6 +177,8 @@ PROC_ERR:
         Optional ByVal blnTranspose As Boolean = False, _
         Optional ByVal objPasteToWorksheet As Object = Nothing _
         ) As Short
+
+        On Error Resume Next
 
         If IsExcelUp() = False Then
             Return -1

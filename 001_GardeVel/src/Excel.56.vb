@@ -65,7 +65,8 @@ Partial Public Class Excel
 
                         ' For the text kg and the area $A$1 this evaluates $A$1&"kg". The area's
                         ' value plus kg is then written back as the new contents.
-                        lFormulas = "tttt&""" & strText & """"
+                        ' A quote in the text is doubled inside the string literal.
+                        lFormulas = "tttt&""" & Replace(strText, """", """""") & """"
 
                         For Each objArea In oRange.Areas
                             objArea.Formula = objExcel.Evaluate(Replace(lFormulas, "tttt", objArea.Address))

@@ -107,14 +107,14 @@ Error_Section:
         ElseIf intValueSignOperation = ValueSignType.xloNegativeToPositive Then
             cnt = objCells.Count
             For Each c In objCells
-                If c.Value < 0 Then
+                If IsNumeric(c.Value) AndAlso c.Value < 0 Then
                     c.Value = c.Value * -1
                 End If
             Next c
         ElseIf intValueSignOperation = ValueSignType.xloPositiveToNegative Then
             cnt = objCells.Count
             For Each c In objCells
-                If c.Value > 0 Then
+                If IsNumeric(c.Value) AndAlso c.Value > 0 Then
                     c.Value = c.Value * -1
                 End If
             Next c
@@ -143,7 +143,7 @@ Error_Section:
         Dim i As Integer
 
         strBuffer = ""
-        For i = 1 To Len(s)
+        For i = 1 To Len(CStr(s))
             iCode = Asc(Mid(CStr(s), i, 1))
             If iCode >= 97 And iCode <= 122 Then
                 strBuffer = strBuffer & Chr(iCode - 32)
@@ -169,7 +169,7 @@ Error_Section:
         Dim bolCapNext As Boolean
 
         strBuffer = ""
-        l = Len(s)
+        l = Len(CStr(s))
 
         strBuffer = UCase(Left(CStr(s), 1))
         bolCapNext = False

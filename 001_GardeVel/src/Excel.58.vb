@@ -31,15 +31,17 @@ Partial Public Class Excel
         Dim objXl
         objXl = objWorksheet.OLEObjects.Add(ClassType:="Forms.ComboBox.1", Link:=False, DisplayAsIcon:=False, Left:=intLeft, Top:=intTop, Width:=intWidth, Height:=intHeight)
 
+        ' The link, the fill range, the placement and the name belong to the control on the sheet
+        ' (objXl); the rest to the combo box inside it.
         With objXl.object
-            .LinkedCell = strLinkedCell
+            objXl.LinkedCell = strLinkedCell
             .AutoSize = False
             .ListRows = 12
             .SelectionMargin = False
             If Trim(strListFillRange) <> "" Then
-                .ListFillRange = strListFillRange
+                objXl.ListFillRange = strListFillRange
             End If
-            .Placement = intPlacement
+            objXl.Placement = intPlacement
             .ColumnCount = 1
             .ColumnWidths = 1
             With .Font
@@ -49,7 +51,7 @@ Partial Public Class Excel
             End With
         End With
 
-        objXl.object.Name = strListName
+        objXl.Name = strListName
         Dim i As Integer
         ' Supplied items are used only when no fill range is given; otherwise arrItems is
         ' ignored.

@@ -234,8 +234,9 @@ ReturnTwo:
                     obWSheet.Copy(Before:=obWSheet)
             End Select
 
-            ' Relies on the new copy being the active sheet after Copy.
-            If Len(strWorksheet) Then obWBook.ActiveSheet.Name = strWorksheet
+            ' Relies on the new copy being the active sheet after Copy, in whichever workbook it
+            ' landed.
+            If Len(strWorksheet) Then objExcel.ActiveSheet.Name = strWorksheet
         Else
             Select Case VarType(objWSheet)
                 Case VariantType.String
@@ -281,8 +282,8 @@ ReturnTwo:
             CopyWorksheet = -3
             Exit Function
         Else
-            ' On success, later calls work on the copy.
-            objWorksheet = objWorkbook.ActiveSheet
+            ' On success, later calls work on the copy, wherever it landed.
+            objWorksheet = objExcel.ActiveSheet
             CopyWorksheet = 1
             Exit Function
         End If

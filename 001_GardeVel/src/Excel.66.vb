@@ -255,16 +255,17 @@ L0:
         Do While Not objRecords.EOF
             ' This uses the same last-field split as the heading row, so data columns line up with
             ' the headings.
+            ' A Null field is written empty, and a quote inside a quoted value is doubled.
             For i = 0 To objRecords.Fields.Count - 2
                 If blnQuotes Then
                     objTotal.Append(""""c)
                     'UPGRADE_WARNING: Couldn't resolve default property of object objRecords.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                    objTotal.Append(CStr(objRecords.Fields(i).Value))
+                    objTotal.Append(Replace(CStr(objRecords.Fields(i).Value & ""), """", """"""))
                     objTotal.Append(""""c)
                     objTotal.Append(strDelimiter)
                 Else
                     'UPGRADE_WARNING: Couldn't resolve default property of object objRecords.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                    objTotal.Append(CStr(objRecords.Fields(i).Value))
+                    objTotal.Append(CStr(objRecords.Fields(i).Value & ""))
                     objTotal.Append(strDelimiter)
                 End If
             Next
@@ -272,11 +273,11 @@ L0:
             If blnQuotes Then
                 objTotal.Append(""""c)
                 'UPGRADE_WARNING: Couldn't resolve default property of object objRecords.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                objTotal.Append(CStr(objRecords.Fields(i).Value))
+                objTotal.Append(Replace(CStr(objRecords.Fields(i).Value & ""), """", """"""))
                 objTotal.Append(""""c)
             Else
                 'UPGRADE_WARNING: Couldn't resolve default property of object objRecords.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                objTotal.Append(CStr(objRecords.Fields(i).Value))
+                objTotal.Append(CStr(objRecords.Fields(i).Value & ""))
             End If
 
             PrintLine(intFile, objTotal.ToString())
@@ -297,6 +298,7 @@ L0:
 
 L0:
 
+        FileClose(intFile)
         objRecords.Close()
         objDatabase.Close()
         objRecords = Nothing
@@ -307,6 +309,7 @@ L0:
     End Function
 
     Function DeleteRange(ByVal strRange As String) As Short
+        On Error Resume Next
         If Not IsExcelUp() Then
             DeleteRange = -1
             Exit Function

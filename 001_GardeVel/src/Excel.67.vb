@@ -78,7 +78,7 @@ Partial Public Class Excel
         intGroups = intGroups - 1
 
         ' Insert new rows and/or page breaks.
-        If intGrowth > 0 Then
+        If intGrowth > 0 Or blnInsertPageBreaks Then
 
             ' Find the row of the first duplicate.
             strFirstValue = objWorksheet.Cells(intStartRow, intCol).Value

@@ -258,14 +258,14 @@ Partial Public Class Excel
 
 	Public Function SetZoom(ByVal intZoomPercent As Integer) As Int16
 
-		'Do not put error handler here
+		' Errors are resumed so that a failed Activate or Zoom is read from Err.Number and
+		' returned as -2 or -4.
+		On Error Resume Next
 
 		If Not IsExcelUp() Then
 			Return -1
 		End If
 
-		' With no error handler, a failing call throws to the caller instead of returning -2 or
-		' -4.
 		objWorkbook.Activate()
 		If Err.Number Then Return -2
 		' Zoom is limited to 10 through 400 percent.

@@ -157,6 +157,8 @@ errhandler:
 
     Public Function ZoomWorksheet(ByVal intZoomPercent As Integer) As Short
 
+        On Error Resume Next
+
         If Not IsExcelUp() Then
             ZoomWorksheet = -1
             Exit Function
@@ -215,6 +217,8 @@ errhandler:
     End Function
 
     Public Function DeleteColumn(ByVal intCol As ColType) As Short
+
+        On Error Resume Next
 
         If Not IsExcelUp() Then
             DeleteColumn = -1

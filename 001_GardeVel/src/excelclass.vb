@@ -55,8 +55,8 @@ Partial Public Class Excel
         End If
         '---------------------------------------------------------------------------------------------------
 
-        'in case this object is being re-used
-        If objExcel.Visible = False Or objExcel.Workbooks.Count = 0 Then
+        'in case this object is being re-used (on a first call objExcel is Nothing and nothing is closed)
+        If Not objExcel Is Nothing AndAlso (objExcel.Visible = False Or objExcel.Workbooks.Count = 0) Then
             ' CloseExcel closes every workbook in whatever Excel instance GetObject finds, not
             ' only those this object opened, and then quits it.
             Call CloseExcel(False)

@@ -12,7 +12,7 @@ Namespace ADODB
         Public LockType As LockTypeEnum = LockTypeEnum.adLockReadOnly, CacheSize As Integer = 1
         Friend Names As New List(Of String), Types As New List(Of Integer), Data As New List(Of Object()), Rids As New List(Of Long)
         Private Act As Object, Con As Connection, Own As Boolean, Table As String, Pos As Integer, Gone As Boolean, NewRow As Boolean
-        Private Changed As New SortedSet(Of Integer)
+        Private Changed As New SortedSet(Of Integer), Before As Object()
 
         Public Property ActiveConnection As Object
             Get
@@ -154,6 +154,7 @@ Namespace ADODB
         End Function
 
         Friend Sub SetValue(i As Integer, v As Object)
+            If Not NewRow AndAlso Changed.Count = 0 Then Before = CType(Row().Clone(), Object())
             Row()(i) = If(v, DBNull.Value)
             Changed.Add(i)
         End Sub
@@ -194,6 +195,23 @@ Namespace ADODB
             Data.RemoveAt(Pos) : Rids.RemoveAt(Pos) : Gone = True : NewRow = False : Changed.Clear()
         End Sub
 
+        ' adEditNone 0, adEditInProgress 1, adEditAdd 2.
+        Public ReadOnly Property EditMode As Integer
+            Get
+                Return If(NewRow, 2, If(Changed.Count > 0, 1, 0))
+            End Get
+        End Property
+
+        ' Drops the record being added, or restores the one being edited.
+        Public Sub CancelUpdate()
+            If NewRow Then
+                Data.RemoveAt(Pos) : Rids.RemoveAt(Pos)
+            ElseIf Changed.Count > 0 Then
+                Data(Pos) = Before
+            End If
+            NewRow = False : Changed.Clear()
+        End Sub
+
         Private Sub Editable()
             If Table Is Nothing OrElse LockType = LockTypeEnum.adLockReadOnly Then Throw Connection.Fail(3251, "Current Recordset does not support updating. This may be a limitation of the provider, or of the selected locktype.")
         End Sub
@@ -221,7 +239,9 @@ Namespace ADODB
             Return s.ToString()
         End Function
 
+        ' As in ADO, a record still being added or edited must be updated or cancelled first.
         Public Sub Close()
+            If EditMode <> 0 Then Throw Connection.Fail(3219, "Operation is not allowed in this context.")
             Names.Clear() : Types.Clear() : Data.Clear() : Rids.Clear() : Changed.Clear()
             Pos = 0 : Gone = False : NewRow = False : Table = Nothing
             If Own Then Con.Close()

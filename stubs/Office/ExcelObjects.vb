@@ -166,7 +166,7 @@ Namespace XlStandIn
         End Function
     End Class
 
-    ''' <summary>An OLE control's `.Object` (a combo box ...): settings recorded, AddItem collects the list, Name renames the control.</summary>
+    ''' <summary>An OLE control's `.Object` (a combo box ...): settings recorded, AddItem collects the list.</summary>
     Public Class Control
         Inherits Bag
         Private ReadOnly m_objOwner As Shape
@@ -176,15 +176,6 @@ Namespace XlStandIn
             m_objOwner = owner
             Props("Font") = New Bag("font")
         End Sub
-
-        Public Property Name As String
-            Get
-                Return m_objOwner.Name
-            End Get
-            Set(ByVal value As String)
-                m_objOwner.Props("Name") = value
-            End Set
-        End Property
 
         Public Sub AddItem(ByVal Item As Object, Optional ByVal Index As Object = Nothing)
             Dim o As Object = Nothing

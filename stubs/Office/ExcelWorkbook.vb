@@ -79,7 +79,7 @@ Namespace XlStandIn
         Friend m_strFull As String, m_strName As String
         Friend m_strPassword As String, m_strWritePassword As String
         Friend Closed As Boolean
-        Friend m_blnProtected As Boolean, m_strProtectPassword As String = ""
+        Friend m_blnProtected As Boolean, m_strProtectPassword As String = "", m_blnProtectWindows As Boolean
         Public ReadOnly Objects As New List(Of Bag)
         Private ReadOnly m_lstWindows As New List(Of Window)
         Public Saved As Boolean = True
@@ -214,6 +214,7 @@ Namespace XlStandIn
 
         Public Sub Protect(Optional ByVal Password As Object = Nothing, Optional ByVal Structure_ As Object = Nothing, Optional ByVal Windows As Object = Nothing)
             m_blnProtected = True
+            m_blnProtectWindows = Not Xl.Missing(Windows) AndAlso CBool(Windows)
             m_strProtectPassword = If(Xl.Missing(Password), "", CStr(Password))
             Saved = False
         End Sub
@@ -221,9 +222,15 @@ Namespace XlStandIn
         Public Sub Unprotect(Optional ByVal Password As Object = Nothing)
             If Not m_blnProtected Then Return
             If m_strProtectPassword <> If(Xl.Missing(Password), "", CStr(Password)) Then Throw Xl.Fail()
-            m_blnProtected = False
+            m_blnProtected = False : m_blnProtectWindows = False
             Saved = False
         End Sub
+
+        Public ReadOnly Property ProtectWindows As Boolean
+            Get
+                Return m_blnProtectWindows
+            End Get
+        End Property
 
         Public ReadOnly Property ProtectStructure As Boolean
             Get

@@ -27,7 +27,11 @@ Public Class CoreTests
         Assert.Equal(Path.GetFileName(f), CStr(App().ActiveWorkbook.Name))
         OnUi(Sub() XL.CloseExcel(False))
         Assert.False(OnUi(Function() XL.IsExcelUp()))
+        ' The first open after CloseExcel joins an Excel that is already running and closes none of its workbooks.
+        Dim user = OnUi(Function() CreateObject("Excel.Application"))
+        OnUi(Sub() user.Workbooks.Add())
         OpenBook("sample2.xls")
+        Assert.Equal(2, OnUi(Function() CInt(user.Workbooks.Count)))
         OnUi(Sub() XL.CloseExcelHiddenInstances())
         Assert.False(OnUi(Function() XL.IsExcelUp()))
     End Sub
@@ -196,6 +200,9 @@ Public Class CoreTests
         Assert.Equal("Last", OnUi(Function() XL.ActiveWorksheetName()))
         Assert.Equal("Sheet1,Before,Sheet2,Sheet3,After,Sheet4,Last", SheetList())
         Assert.Equal(-3S, OnUi(Function() XL.AddWorksheet("x", InsertType.xloBefore, "none.xls")))
+        Dim other = OnUi(Function() CStr(App().Workbooks.Add().Name))
+        Assert.Equal(1S, OnUi(Function() XL.AddWorksheet("Extra", InsertType.xloBefore, other)))
+        Assert.Equal("Extra", OnUi(Function() XL.ActiveWorksheetName()))
     End Sub
 
     <Fact>
@@ -221,6 +228,11 @@ Public Class CoreTests
         Assert.Equal(1S, OnUi(Function() XL.NameWorksheet("Current")))
         Assert.Equal("Bands,Second,Current,Sheet4", SheetList())
         Assert.Contains("The Beatles", SheetText("Bands"))
+        Dim ws = OnUi(Function() App().ActiveWorkbook.Worksheets("Sheet4"))
+        Assert.Equal(1S, OnUi(Function() XL.NameWorksheet("Fourth", ws)))
+        Assert.Equal(-3S, OnUi(Function() XL.NameWorksheet("Other", "Nope")))
+        Assert.Equal(-3S, OnUi(Function() XL.NameWorksheet("Bands", 2)))
+        Assert.Equal("Bands,Second,Current,Fourth", SheetList())
     End Sub
 
     <Fact>
@@ -234,6 +246,13 @@ Public Class CoreTests
         Assert.Equal(SheetText("Sheet1"), SheetText("Tail"))
         Assert.Contains("cell" & vbTab & "A1" & vbTab & "s" & vbTab & "The Beatles", SheetText("Copy"))
         Assert.Equal(-3S, OnUi(Function() XL.CopyWorksheet("Nope")))
+        ' With another workbook named, After puts the copy beside its source and End in that workbook.
+        Dim other = OnUi(Function() App().Workbooks.Add())
+        Assert.Equal(1S, OnUi(Function() XL.CopyWorksheet("Sheet2", InsertType.xloAfter, "Again", CStr(other.Name))))
+        Assert.Equal(1S, OnUi(Function() XL.CopyWorksheet("Sheet2", InsertType.xloEnd, "Away", CStr(other.Name))))
+        Assert.Equal("Away", OnUi(Function() XL.ActiveWorksheetName()))
+        Assert.Equal("Sheet1,Sheet2,Sheet3,Away", OnUi(Function() String.Join(",", CType(other.Worksheets, IEnumerable).Cast(Of Object).Select(Function(s) CStr(s.Name)))))
+        Assert.Equal("Sheet1,Copy,Sheet2,Again,Front,Sheet3,Sheet4,Tail", SheetList())
     End Sub
 
     <Fact>
@@ -259,6 +278,9 @@ Public Class CoreTests
         Assert.Equal(1S, OnUi(Function() XL.SortWorksheets(SortOrderType.DESCENDING)))
         Assert.Equal("Sheet3,Sheet2,Sheet1,cherry,banana,Apple", SheetList())
         Assert.Equal("banana", OnUi(Function() XL.ActiveWorksheetName()))
+        OnUi(Function() XL.AddWorksheet("007", InsertType.xloEnd))
+        Assert.Equal(1S, OnUi(Function() XL.SortWorksheets()))
+        Assert.Equal("007,Apple,banana,cherry,Sheet1,Sheet2,Sheet3", SheetList())
     End Sub
 
     <Fact>
@@ -272,6 +294,10 @@ Public Class CoreTests
         Assert.Equal(1S, OnUi(Function() XL.HideWorksheet()))
         Assert.Equal(1S, OnUi(Function() XL.UnhideWorksheet()))
         Assert.Equal("Sheet1,Sheet2/0,Sheet3,Sheet4", SheetList())
+        Dim ws = OnUi(Function() App().ActiveWorkbook.Worksheets("Sheet2"))
+        Assert.Equal(1S, OnUi(Function() XL.UnhideWorksheet(ws)))
+        Assert.Equal("Sheet1,Sheet2,Sheet3,Sheet4", SheetList())
+        OnUi(Function() XL.HideWorksheet("Sheet2"))
         OnUi(Function() XL.HideWorksheet("Sheet3") + XL.HideWorksheet("Sheet4"))
         Assert.Equal(-3S, OnUi(Function() XL.HideWorksheet("Sheet1")))
     End Sub
@@ -304,6 +330,10 @@ Public Class CoreTests
         Assert.DoesNotContain("protection", SheetText("Sheet1"))
         Assert.Contains("cell" & vbTab & "B40" & vbTab & "s" & vbTab & "open", SheetText("Sheet1"))
         Assert.Equal(-3S, OnUi(Function() XL.ProtectWorksheet("Nope")))
+        Assert.Equal(1S, OnUi(Function() XL.ProtectWorksheet("Sheet2")))
+        Dim ws = OnUi(Function() App().ActiveWorkbook.Worksheets("Sheet2"))
+        Assert.Equal(1S, OnUi(Function() XL.UnprotectWorksheet(ws)))
+        Assert.DoesNotContain("protection", SheetText("Sheet2"))
     End Sub
 
     <Fact>
@@ -311,10 +341,14 @@ Public Class CoreTests
         Dim f = OpenBook("sample2.xls")
         Assert.Equal(1S, OnUi(Function() XL.ProtectWorkbook(, "pw")))
         Assert.Contains("object" & vbTab & "workbookprotection" & vbTab & "password=pw", SavedBook())
+        Assert.True(CBool(OnUi(Function() App().ActiveWorkbook.ProtectWindows)))
         Assert.Equal(-3S, OnUi(Function() XL.UnprotectWorkbook(, "bad")))
         Assert.Equal(1S, OnUi(Function() XL.UnprotectWorkbook(Path.GetFileName(f), "pw")))
         Assert.DoesNotContain("workbookprotection", SavedBook())
         Assert.Equal(-3S, OnUi(Function() XL.ProtectWorkbook("none.xls")))
+        Assert.Equal(1S, OnUi(Function() XL.ProtectWorkbook()))
+        Assert.Equal(1S, OnUi(Function() XL.UnprotectWorkbook(App().ActiveWorkbook)))
+        Assert.DoesNotContain("workbookprotection", SavedBook())
     End Sub
 
     <Fact>
@@ -394,6 +428,8 @@ Public Class CoreTests
         Dim r1, c1, r2, c2 As Integer
         Assert.Equal(1S, OnUi(Function() XL.GetRowCol("B3:AD10", r1, c1, r2, c2)))
         Assert.Equal({3, 2, 10, 30}, {r1, c1, r2, c2})
+        Assert.Equal(1S, OnUi(Function() XL.GetRowCol("$C$4:$E$6", r1, c1, r2, c2)))
+        Assert.Equal({4, 3, 6, 5}, {r1, c1, r2, c2})
         Assert.Equal(-3S, OnUi(Function() XL.GetRowCol("A70000", r1, c1)))
         Assert.Equal({0, 1}, {r1, c1})
     End Sub

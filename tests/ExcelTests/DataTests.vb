@@ -97,11 +97,15 @@ Public Class DataTests
                          s.Add(XL.TwoDArrayToExcel(a2, 5, 1)) : s.Add(XL.RowsAdded & "x" & XL.ColsAdded)
                          s.Add(XL.TwoDArrayToExcel(a2, 8, 1, GardeVel.Excel.DisplayType.xloTranspose)) : s.Add(XL.RowsAdded & "x" & XL.ColsAdded)
                          s.Add(XL.ArrayToExcel(a2, "E1"))
+                         Dim b2 As Object = Array.CreateInstance(GetType(Object), {2, 2}, {1, 1})
+                         b2(1, 1) = "p" : b2(2, 2) = "q"
+                         s.Add(XL.ArrayToExcel(b2, "J1"))
                          s.Add(XL.ThreeDArrayToExcel(a3, 20, 1))
                          s.Add(XL.OneDArrayToExcel("x", 1, 1)) : s.Add(XL.TwoDArrayToExcel("x", 1, 1)) : s.Add(XL.ThreeDArrayToExcel("x", 1, 1)) : s.Add(XL.ArrayToExcel("x", "A1"))
                          Return s
                      End Function)
-        Assert.Equal("1|3|1|2|1|2x3|1|3x2|1|1|-4|-4|-4|-3", Arr(r))
+        Assert.Equal("1|3|1|2|1|2x3|1|3x2|1|1|1|-4|-4|-4|-3", Arr(r))
+        Assert.Equal("p|q||", Vals("J1 K2 L1 J3"))
         Assert.Equal("a|b|c|d|e", Vals("A1 A2 A3 B1 C1"))
         Assert.Equal("0|1|2|10|11|12", Vals("A5 B5 C5 A6 B6 C6"))
         Assert.Equal("0|10|1|11|2|12", Vals("A8 B8 A9 B9 A10 B10"))
@@ -169,10 +173,17 @@ Public Class DataTests
                          For Each h In {"Name", "Age"} : lv3.Columns.Add(h) : Next
                          Dim t(,) As Object = {{"A", "1"}, {"B", "2"}}
                          s.Add(XL.TwoDArrayToListView(t, lv3, "B")) : s.Add(lv3.Items.Count & ":" & lv3.Items(1).SubItems(1).Text)
+                         Dim t1 As Object = Array.CreateInstance(GetType(Object), {2, 2}, {1, 1})
+                         t1(1, 1) = "C" : t1(1, 2) = "3" : t1(2, 1) = "D" : t1(2, 2) = "4"
+                         Dim lv4 As New ListView With {.View = View.Details}
+                         UiForm.Controls.Add(lv4)
+                         Dim hw4 = lv4.Handle
+                         For Each h In {"Name", "Age"} : lv4.Columns.Add(h) : Next
+                         s.Add(XL.TwoDArrayToListView(t1, lv4, New Object() {"D"})) : s.Add(lv4.Items.Count & ":" & lv4.Items(1).SubItems(1).Text & ":" & lv4.SelectedItems(0).Text)
                          UiForm.Controls.Clear()
                          Return s
                      End Function)
-        Assert.Equal("1|1|1|3:28:Sean|1|3:Sex:Sean|1|0:Karen|1|2:2", Arr(r))
+        Assert.Equal("1|1|1|3:28:Sean|1|3:Sex:Sean|1|0:Karen|1|2:2|1|2:4:D", Arr(r))
         Assert.Equal("Name|Age|Sex|Fred|34|M|Sean", Vals("A1 B1 C1 A2 B2 C2 A4"))
         Assert.Equal("Karen|28|F|", Vals("A6 A7 A8 B6"))
     End Sub
@@ -326,9 +337,10 @@ Public Class DataTests
                          s.Add(XL.DictionaryToArray(dt, a6, True)) : s.Add(a6(1, 0) & "=" & a6(1, 1))
                          Dim bad As Object = "x"
                          s.Add(XL.OneDArrayToText("x", t1, eol)) : s.Add(XL.TwoDArrayToCollection("x", cl)) : s.Add(XL.MultiLineTextToOneDArray("a", bad))
+                         s.Add(XL.TwoDArrayToTextFile(New Object(,) {{"a ""b"""}}, f2, ",", True)) : s.Add(File.ReadAllText(f2).Trim())
                          Return s
                      End Function)
-        Assert.Equal("1|a|b|c||1|""a""/""b"".|1|a/b|1|1,x;2,y;|1|""1"",""x""/""2"",""y""|1|1:y|1|a|b|1|p|q|1|2:2|1|1|2|1|y|1|2=y|-1|-1|-1", Arr(r))
+        Assert.Equal("1|a|b|c||1|""a""/""b"".|1|a/b|1|1,x;2,y;|1|""1"",""x""/""2"",""y""|1|1:y|1|a|b|1|p|q|1|2:2|1|1|2|1|y|1|2=y|-1|-1|-1|1|""a """"b""""""", Arr(r))
     End Sub
 
     <Fact>
@@ -347,9 +359,11 @@ Public Class DataTests
                          s.Add(XL.XMLFileToDataTable(x, t2o)) : s.Add(t2o.Rows(0)("price"))
                          UiForm.Controls.Add(dg)
                          s.Add(XL.XMLFileToDataGrid(p, dg)) : s.Add(CType(dg.DataSource, Object).Count)
+                         t.Rows.Add(DBNull.Value, "say ""hi""")
+                         s.Add(XL.DataTableToTextFile(t, f3, False, ";", True)) : s.Add(String.Join("/", File.ReadAllLines(f3)))
                          UiForm.Controls.Clear()
                          Return s
                      End Function)
-        Assert.Equal("1|symbol;price/MSFT;27.5|1|1|6:INTC|1|27.5|1|6", Arr(r))
+        Assert.Equal("1|symbol;price/MSFT;27.5|1|1|6:INTC|1|27.5|1|6|1|""MSFT"";""27.5""/"""";""say """"hi""""""", Arr(r))
     End Sub
 End Class

@@ -4,6 +4,8 @@ Imports System.Text.RegularExpressions
 Public Class DatabaseTests
     Private Const Pick As String = "Select AU_ID As [ID Number], [Year Born] As [Birth Date], Author As [Author Name] From Authors"
     Private Const All3 As String = "1,Ann,1950;2,Bob,1960;3,Cy,1970;"
+    Private Const Said As String = "Select Author, Null As Note, 'say ""hi""' As Said From Authors Where AU_ID = 1"
+    Private Const SaidLine As String = """Ann"","""",""say """"hi"""""""
 
     Private Shared Function NewDb() As String
         Dim f = Path.Combine(Scratch, Guid.NewGuid().ToString("N") & ".db")
@@ -77,8 +79,13 @@ Public Class DatabaseTests
     <Fact>
     Public Sub RecordsetToTextFileWritesQuotedLines()
         Dim f = Path.Combine(Scratch, "rs.txt")
-        Assert.Equal(1S, OnUi(Function() XL.ADORecordsetToTextFile(Query(NewDb(), "Select * From Authors"), f, True, ",", True)))
+        Dim db = NewDb()
+        Assert.Equal(1S, OnUi(Function() XL.ADORecordsetToTextFile(Query(db, "Select * From Authors"), f, True, ",", True)))
         Assert.Equal({"""AU_ID"",""Author"",""Year Born""", """1"",""Ann"",""1950""", """2"",""Bob"",""1960""", """3"",""Cy"",""1970"""}, File.ReadAllLines(f))
+        ' A failed export closes its file, so the next one can write it; Null is written empty and a quote doubled.
+        Assert.Equal(-1S, OnUi(Function() XL.ADORecordsetToTextFile(Query(db, "Select * From Authors Where AU_ID = 0"), f)))
+        Assert.Equal(1S, OnUi(Function() XL.ADORecordsetToTextFile(Query(db, Said), f, False, ",", True)))
+        Assert.Equal({SaidLine}, File.ReadAllLines(f))
     End Sub
 
     <Fact>
@@ -106,6 +113,8 @@ Public Class DatabaseTests
         Dim f = Path.Combine(Scratch, "dsn.csv")
         Assert.Equal(1S, OnUi(Function() XL.ADODatabaseTableToTextFile("TestDSN", Pick, f, "", "", True, ",", False)))
         Assert.Equal({"ID Number,Birth Date,Author Name", "1,1950,Ann", "2,1960,Bob", "3,1970,Cy"}, File.ReadAllLines(f))
+        Assert.Equal(1S, OnUi(Function() XL.ADODatabaseTableToTextFile("TestDSN", Said, f, "", "", False, ",", True)))
+        Assert.Equal({SaidLine}, File.ReadAllLines(f))
     End Sub
 
     <Fact>

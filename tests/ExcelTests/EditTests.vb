@@ -142,6 +142,9 @@ Public Class EditTests
         Assert.Equal(1, OnUi(Function() XL.FindInWorkbookAndReplace("Movie", "Film", a, False, CD.xloComments)))
         Assert.Equal("Sheet1!$B$12", Arr(a))
         Assert.Contains("comment=Ann Sample:\nFilm titles.", F(Book(), "B12"))
+        a = New Object() {}
+        Assert.Equal(1, OnUi(Function() XL.FindInWorksheetAndReplace("Film", "Movie", a, False, CD.xloComments, CP.xloPart, False)))
+        Assert.Equal("$B$12", Arr(a))
     End Sub
 
     <Fact>
@@ -222,6 +225,11 @@ Public Class EditTests
         Assert.Equal(1S, OnUi(Function() XL.MoveRange("A2:C2", "D5")))
         d = Book()
         Assert.Equal({Nothing, Nothing, "x", "2", "y"}, {V(d, "A2"), V(d, "C2"), V(d, "D5"), V(d, "E5"), V(d, "F5")})
+        Put("Sheet1", "H1", 1, "H2", 2, "H3", 3)
+        Assert.Equal(1S, OnUi(Function() XL.MoveRange("H1:H3", "H2")))
+        d = Book()
+        Assert.Equal({Nothing, "1", "2", "3"}, {V(d, "H1"), V(d, "H2"), V(d, "H3"), V(d, "H4")})
+        Assert.Equal({-3S, -3S}, OnUi(Function() {XL.MoveRange("H2:H4", "no range"), XL.CopyRange("H2:H4", "no range")}))
         Assert.Equal(1S, OnUi(Function() XL.SwapRanges("D1:E1", "D5:E5")))
         d = Book()
         Assert.Equal({"x", "2", "1"}, {V(d, "D1"), V(d, "E1"), V(d, "D5")})
@@ -279,6 +287,8 @@ Public Class EditTests
         Assert.Equal(1S, OnUi(Function() XL.AddText("A1", ">", Excel.AddTextType.xloAfterLastCharacter)))
         Assert.Equal(1S, OnUi(Function() XL.AddText("A1", "_", Excel.AddTextType.xloAfterNthCharacter, 4)))
         Assert.Equal("<tH_E BEATLES>", V(Book(), "A1"))
+        Assert.Equal(1S, OnUi(Function() XL.AddText("A2", " ""live""", Excel.AddTextType.xloAfterLastCharacter)))
+        Assert.Equal("<Pink floyd. The end ""live""", V(Book(), "A2"))
         Assert.Equal(1S, OnUi(Function() XL.RemoveText("A1", 1, Excel.RemoveTextType.xloRemoveFromLeft)))
         Assert.Equal(1S, OnUi(Function() XL.RemoveText("A1", 1, Excel.RemoveTextType.xloRemoveFromRight)))
         Assert.Equal("tH_E BEATLES", V(Book(), "A1"))
@@ -305,6 +315,12 @@ Public Class EditTests
         Assert.Equal({"12", "5", "7"}, {V(Book(), "D1"), V(Book(), "D2"), V(Book(), "D3")})
         Assert.Equal(1S, OnUi(Function() XL.ChangeValueSign("D2:D3", Excel.ValueSignType.xloPositiveToNegative)))
         Assert.Equal({"12", "-5", "-7"}, {V(Book(), "D1"), V(Book(), "D2"), V(Book(), "D3")})
+        Put("Sheet1", "D1", "Amount", "E1", 123456789, "E2", 5)
+        Assert.Equal(1S, OnUi(Function() XL.ChangeValueSign("D1:D3", Excel.ValueSignType.xloNegativeToPositive)))
+        Assert.Equal({"Amount", "5", "7"}, {V(Book(), "D1"), V(Book(), "D2"), V(Book(), "D3")})
+        Assert.Equal(1S, OnUi(Function() XL.ChangeTextCase("E1", Excel.TextCaseType.xloSentence)))
+        Assert.Equal(1S, OnUi(Function() XL.ChangeTextCase("E2", Excel.TextCaseType.xloToggle)))
+        Assert.Equal({"123456789", "5"}, {V(Book(), "E1"), V(Book(), "E2")})
     End Sub
 
     <Fact>
@@ -332,6 +348,13 @@ Public Class EditTests
         Dim a3 As Object = New Object(,,) {{{1.0, 2.0}}}
         Assert.Equal(1S, OnUi(Function() XL.ComputeThreeDArray(a3, Excel.ComputeType.xloSubtract, 1)))
         Assert.Equal(1.0, CDbl(a3(0, 0, 1)))
+        ' xloCustom puts the value where "?" stands in the template.
+        Put("Sheet1", "D1", 4)
+        Assert.Equal(1S, OnUi(Function() XL.ComputeCells(1, C(4), 1, C(4), Excel.ComputeType.xloCustom, "?*2+1")))
+        Assert.Equal("9", V(Book(), "D1"))
+        Dim c1 As Object = New Object() {3.0}, c2 As Object = New Object(,) {{3.0}}, c3 As Object = New Object(,,) {{{3.0}}}
+        Assert.Equal({1S, 1S, 1S}, OnUi(Function() {XL.ComputeOneDArray(c1, Excel.ComputeType.xloCustom, "?+1"), XL.ComputeTwoDArray(c2, Excel.ComputeType.xloCustom, "?+1"), XL.ComputeThreeDArray(c3, Excel.ComputeType.xloCustom, "?+1")}))
+        Assert.Equal({"3+1", "3+1", "3+1"}, {CStr(c1(0)), CStr(c2(0, 0)), CStr(c3(0, 0, 0))})
         Assert.Equal(Math.Log(5 + Math.Sqrt(26)), CDbl(OnUi(Function() XL.RunFunction(5, Excel.FunctionType.xloASINH))), 9)
         Assert.Equal(4.0, CDbl(OnUi(Function() XL.RunFunction(2.5, Excel.FunctionType.xloEVEN))))
         Assert.Equal(24.0, CDbl(OnUi(Function() XL.RunFunction(4, Excel.FunctionType.xloFACT))))
@@ -426,6 +449,9 @@ Public Class EditTests
         d = Book()
         Assert.Equal({"a", Nothing, "3", Nothing, "b"}, {V(d, "C1"), V(d, "D1"), V(d, "E1"), V(d, "F1"), V(d, "G1")})
         Assert.Equal(-3, OnUi(Function() XL.DeleteColumnDuplicates(0, C(1), 9)))
+        Put("Sheet1", "H2", "p", "H3", "p", "H4", "r")
+        OnUi(Function() XL.DeleteColumnDuplicates(2, C(8), 4, False, False, True))
+        Assert.Contains("row" & vbTab & "4" & vbTab & "pagebreak=-4135", SavedBook())
     End Sub
 
     ''' <summary>Blocks of figures in B (labels in A) split by blank rows, rows 2-3 / 5-7.</summary>
@@ -481,6 +507,8 @@ Public Class EditTests
         Assert.Equal(1S, OnUi(Function() XL.InsertSums2(2, C(1), C(2), 1, True, False, a)))
         Dim d = Book()
         Assert.Equal({"3", "30"}, {V(d, "C3"), V(d, "C5")})
+        Assert.Equal(1S, OnUi(Function() XL.InsertMaxs2(2, C(1), C(2), 0, False, True)))
+        Assert.Equal({"2", "20"}, {V(Book(), "B3"), V(Book(), "B5")})
         Assert.Equal(1S, OnUi(Function() XL.CreateGroups(2, 5, C(1), C(2))))
     End Sub
 End Class

@@ -58,6 +58,15 @@ Public Class FormatTests
         Assert.Contains("formula1==MOD(ROW()-1,2*1)+1<=1", b)
         Assert.Equal(1S, OnUi(Function() XL.SetAlternateRowShading("A1:D6", 0, 0, GardeVel.Excel.SHADE_ALTERNATE_FILL_REMOVE)))
         Assert.DoesNotContain("MOD(ROW()", SavedBook())
+        ' A later condition of the user's stays when the shading before it is removed.
+        OnUi(Function() XL.SetAlternateRowShading("A1:D6", 255, 0, GardeVel.Excel.RowShadeType.xloConditional))
+        Dim rg As Object = Nothing
+        OnUi(Function() XL.GetRangeObject(rg, "A1:D6"))
+        OnUi(Function() rg.FormatConditions.Add(1, 5, "=10"))
+        Assert.Equal(1S, OnUi(Function() XL.SetAlternateRowShading("A1:D6", 0, 0, GardeVel.Excel.SHADE_ALTERNATE_FILL_REMOVE)))
+        b = SavedBook()
+        Assert.DoesNotContain("MOD(ROW()", b)
+        Assert.Contains("formula1==10", b)
         Assert.Equal(1S, OnUi(Function() XL.SetAlternateRowShading("A1:D6", 255, 0, GardeVel.Excel.RowShadeType.xloStandard)))
         b = SavedBook()
         Assert.Contains("interior=255", Line(b, "cell" & vbTab & "A1"))
@@ -116,6 +125,9 @@ Public Class FormatTests
         Assert.Equal(1S, OnUi(Function() XL.DeleteColumn(1)))
         Assert.Equal("The Beatles", CStr(OnUi(Function() XL.GetCellValue("A1"))))
         Assert.Equal("cell" & vbTab & "A1" & vbTab & "s" & vbTab & "The Beatles", Line(SavedBook(), "cell" & vbTab & "A1"))
+        ' On a protected sheet the failure comes back as a code.
+        Assert.Equal(1S, OnUi(Function() XL.ProtectWorksheet()))
+        Assert.Equal({-4S, -4S, -3S}, OnUi(Function() {XL.InsertColumn(1), XL.DeleteColumn(1), XL.DeleteRange("A1")}))
     End Sub
 
     <Fact>

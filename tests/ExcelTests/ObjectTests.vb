@@ -194,6 +194,7 @@ Public Class ObjectTests
         Assert.Equal("Currency Exchange Rates", Cell(b, "Sheet1", "T1"))
         Assert.Equal("Argentine Peso", Cell(b, "Sheet1", "T5"))
         Assert.Equal("2.97", Cell(b, "Sheet1", "V5"))
+        Serve(1, Sub(url) Assert.Equal(-3S, OnUi(Function() XL.URLtoExcel(url & "none.htm", "T20"))))
     End Sub
 
     <Fact>
@@ -224,8 +225,8 @@ Public Class ObjectTests
         Dim o = SheetLines(SavedBook(), "Sheet1").Where(Function(s) s.StartsWith("object" & vbTab & "control")).ToList()
         Assert.Equal(2, o.Count)
         Assert.Contains("Name=MyList", o(0))
-        Assert.Contains("LinkedCell=A1", o(0))
-        Assert.Contains("ListFillRange=A1:A11", o(0))
+        Assert.Contains(vbTab & "LinkedCell=A1", o(0))
+        Assert.Contains(vbTab & "ListFillRange=A1:A11", o(0))
         Assert.Contains("Name=Fruit", o(1))
         Assert.Contains("Items=apple\norange\nmango", o(1))
         Assert.DoesNotContain("ListFillRange", o(1))
