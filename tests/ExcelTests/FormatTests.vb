@@ -285,5 +285,7 @@ Public Class FormatTests
         OpenBook("sample2.xls")
         Assert.Equal(1S, OnUi(Function() XL.CheckSpelling()))
         Assert.Contains("CheckSpelling", SavedBook())
+        ' A call that failed before them leaves no error behind for these to report.
+        Assert.Equal({-3S, 1S, -3S, 1S, -3S, 1S}, OnUi(Function() {XL.DeleteRange("no range"), XL.CheckSpelling(), XL.DeleteRange("no range"), XL.ZoomWorksheet(150), XL.DeleteRange("no range"), XL.SetZoom(90)}))
     End Sub
 End Class
