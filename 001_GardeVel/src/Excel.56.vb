@@ -98,8 +98,9 @@ Catch_Error:
 
 
         ' A single cell that holds a formula yields Nothing, so AddText then returns -3 and
-        ' changes no cell.
-        If r.Count = 1 And r.HasFormula Then Exit Function
+        ' changes no cell. HasFormula is read only for one cell: on a range that mixes formulas
+        ' and constants it is Null.
+        If r.Count = 1 AndAlso r.HasFormula Then Exit Function
 
         ' A single or merged cell is returned whole, without SpecialCells. With TextOnly it is
         ' kept only when its first value is not numeric. Otherwise it is kept when its first cell
