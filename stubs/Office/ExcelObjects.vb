@@ -161,7 +161,7 @@ Namespace XlStandIn
             If Not Xl.Missing(Filename) Then s.Props("Filename") = Filename
             If Not Xl.Missing(Link) Then s.Props("Link") = Link
             If Not Xl.Missing(DisplayAsIcon) Then s.Props("DisplayAsIcon") = DisplayAsIcon
-            s.Props("Object") = New Control(s)
+            s.Props("Object") = New Control()
             Return ws.Shapes.Add(s)
         End Function
     End Class
@@ -169,11 +169,9 @@ Namespace XlStandIn
     ''' <summary>An OLE control's `.Object` (a combo box ...): settings recorded, AddItem collects the list.</summary>
     Public Class Control
         Inherits Bag
-        Private ReadOnly m_objOwner As Shape
 
-        Public Sub New(ByVal owner As Shape)
+        Public Sub New()
             MyBase.New("object")
-            m_objOwner = owner
             Props("Font") = New Bag("font")
         End Sub
 
