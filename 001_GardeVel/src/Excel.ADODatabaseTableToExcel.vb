@@ -33,7 +33,7 @@ Partial Public Class Excel
         End If
 
         ' The start cell must lie within the worksheet limits of 65536 rows and 256 columns.
-        If ((intRow < 1) Or (intCol < 1) Or (intRow > MAX_ROWS) Or (intCol > 256)) Then
+        If ((intRow < 1) Or (intCol < 1) Or (intRow > MAX_ROWS) Or (intCol > MAX_COLS)) Then
             ADODatabaseTableToExcel = -3
             Exit Function
         End If

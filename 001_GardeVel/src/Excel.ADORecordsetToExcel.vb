@@ -101,7 +101,7 @@ ErrorHandler:
         End If
 
         ' Check bounds
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             Return -3
         End If
 
@@ -270,7 +270,7 @@ ErrorHandler:
         End If
 
         ' Check bounds
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             Return -3
         End If
 

@@ -164,7 +164,7 @@ Partial Public Class Excel
 
             'Use the intelligent 0 addressing to figure this out for us.
             'Set up our formula = (IF MOD(1000+1,2) = 0) THEN TRUE ELSE FALSE
-            With objWorksheet.Cells(MAX_ROWS, 256)
+            With objWorksheet.Cells(MAX_ROWS, MAX_COLS)
                 .Formula = strRNumberFormulaA1
                 strRNumberFormulaA1 = .FormulaLocal
             End With
@@ -184,11 +184,11 @@ Partial Public Class Excel
             If objRange.FormatConditions.Count <> 0 Then
 
                 objRange.Interior.ColorIndex = -4142
-                objWorksheet.Cells(MAX_ROWS, 256).Formula = "=MOD(ROW(),999)"
+                objWorksheet.Cells(MAX_ROWS, MAX_COLS).Formula = "=MOD(ROW(),999)"
                 ' With a comma separator this gives "=MOD(ROW()*", so Like matches any condition
                 ' whose formula starts with MOD(ROW(). Option Compare Text makes the match
                 ' case-insensitive.
-                strRNumberFormulaA1 = Replace(objWorksheet.Cells(MAX_ROWS, 256).FormulaLocal, ",999)", "", 1, -1, CompareMethod.Text) & "*"
+                strRNumberFormulaA1 = Replace(objWorksheet.Cells(MAX_ROWS, MAX_COLS).FormulaLocal, ",999)", "", 1, -1, CompareMethod.Text) & "*"
                 ClearCells("IV65536")
 
                 ' Only conditions matching the MOD(ROW() pattern are deleted. Other conditions on

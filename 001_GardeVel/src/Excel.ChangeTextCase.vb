@@ -235,9 +235,9 @@ Error_Section:
                     If blnCloseBeforeDestroy Then
                         ' WM_CLOSE lets the application shut down itself before the window is
                         ' destroyed.
-                        lngResult = SendMessage(hwndFindWindow, &H10, 0, 0) 'WM_CLOSE = &H10 'Close
+                        lngResult = SendMessage(hwndFindWindow, WM_CLOSE, 0, 0) 'Close
                     End If
-                    lngResult = SendMessage(hwndFindWindow, &H2, 0, 0) 'WM_DESTROY = &H2 'Destroy
+                    lngResult = SendMessage(hwndFindWindow, WM_DESTROY, 0, 0) 'Destroy
                     ' Gives the window time to go away before the next FindWindow call.
                     Sleep(100)
                 End If 'bOK

@@ -340,7 +340,7 @@ Partial Public Class Excel
            End If
 
 		'Validate Row and Column input arguments
-		If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+		If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
 			CollectionToExcel = -4
 			Exit Function 'Exit Function with error value
 		End If

@@ -68,7 +68,7 @@ Partial Public Class Excel
 
         ' Check parameters
         If intStartRow < 1 Or intStartCol < 1 Or _
-                intStartRow > MAX_ROWS Or intStartCol > 256 Then
+                intStartRow > MAX_ROWS Or intStartCol > MAX_COLS Then
             ComputeCells = -3
             Exit Function
         End If

@@ -29,7 +29,7 @@ Partial Public Class Excel
         If (intSeriesType < 1 Or intSeriesType > 2) Then intSeriesType = SeriesType.xloColumns
         If (intLocationType < 1 Or intLocationType > 2) Then intLocationType = LocationType.xloLocationAsNewSheet
         If (intTopRow < 1 Or intTopRow > MAX_ROWS) Then intTopRow = 1
-        If (intLeftCol < 1 Or intLeftCol > 256) Then intLeftCol = 1
+        If (intLeftCol < 1 Or intLeftCol > MAX_COLS) Then intLeftCol = 1
         objRange = objWorksheet.Range(strRange)
         ' The new chart is moved after the last worksheet.
         objWorksheet.Parent.Charts.Add.Move(After:=objWorkbook.Worksheets(objWorkbook.Worksheets.Count))

@@ -22,7 +22,7 @@ Partial Public Class Excel
 
         objWorkbook.Activate()
         If Err.Number Then Return -2
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then Return -3
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then Return -3
         Dim intFirstRow As Integer = intRow
 
         Dim intLastCol As Integer

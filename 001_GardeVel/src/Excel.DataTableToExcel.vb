@@ -65,7 +65,7 @@ Partial Public Class Excel
 
         ' These limits are the sheet size of the Excel 97-2003 format. Only the top-left cell
         ' is checked, not the far corner of the table.
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             Return -3
         End If
         ' Count - 1 gives upper bounds. An empty table gives -1, so the row loops do not run.

@@ -31,7 +31,7 @@ Partial Public Class Excel
         objWorkbook.Activate()
         If Err.Number <> 0 Then Return -2
         If intStartRow < 1 Or intEndRow < 1 Or intStartRow > MAX_ROWS Or intEndRow > MAX_ROWS Then Return -3
-        If intCol < 1 Or intCol > 256 Then Return -3
+        If intCol < 1 Or intCol > MAX_COLS Then Return -3
 
         ' Determine whether for each record we need to keep track of the row number.
         On Error GoTo unHandledError
@@ -142,7 +142,7 @@ unHandledError:
         objWorkbook.Activate()
         If Err.Number <> 0 Then Return -2
         If intRow < 1 Or intRow > MAX_ROWS Then Return -3
-        If intCol < 1 Or intCol > 256 Then Return -3
+        If intCol < 1 Or intCol > MAX_COLS Then Return -3
         objWorksheet.Cells(intRow, intCol).PageBreak = intPageBreak
         If Err.Number <> 0 Then Return -4
         Return 1

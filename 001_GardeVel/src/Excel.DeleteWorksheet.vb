@@ -26,7 +26,7 @@ Partial Public Class Excel
         End If
 
         ' Columns 1-256 and rows up to MAX_ROWS bound the 256 by 65536 grid.
-        If intStartCol < 1 Or intEndCol < 1 Or intStartCol > 256 Or intEndCol > 256 Then
+        If intStartCol < 1 Or intEndCol < 1 Or intStartCol > MAX_COLS Or intEndCol > MAX_COLS Then
             DeleteRowDuplicates = -3
             Exit Function
         End If

@@ -31,7 +31,7 @@ Partial Public Class Excel
         End If
 
         ' Only the starting cell is range-checked, against 65536 rows and 256 columns.
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             DictionaryToExcel = -3
             Exit Function
         End If
@@ -231,7 +231,7 @@ errhandler:
             Exit Function
         End If
 
-        If intCol < 1 Or intCol > 256 Then
+        If intCol < 1 Or intCol > MAX_COLS Then
             DeleteColumn = -3
             Exit Function
         End If

@@ -70,7 +70,7 @@ GotError:
         End If
         ' Only the starting cell is checked. Filling up or left can step to row or column 0, which
         ' raises an error, stops the loop and returns -4.
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             DirListBoxToExcel = -3
             Exit Function
         End If
@@ -182,7 +182,7 @@ GotError:
             TextFileToExcel = -2
             Exit Function
         End If
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             TextFileToExcel = -3
             Exit Function
         End If

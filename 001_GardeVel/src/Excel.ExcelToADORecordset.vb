@@ -57,7 +57,7 @@ Partial Public Class Excel
         End If
 
         'Check whether valid Start Column and Start Row is given
-        If intStartRow < 1 Or intStartCol < 1 Or (intStartRow > MAX_ROWS) Or (intStartCol > 256) Then
+        If intStartRow < 1 Or intStartCol < 1 Or (intStartRow > MAX_ROWS) Or (intStartCol > MAX_COLS) Then
             ExcelToDictionary = -3
             Exit Function
         End If
@@ -172,7 +172,7 @@ ExErr:
         End If
 
         'Check whether valid Start Column and Start Row is given
-        If intStartRow < 1 Or intStartCol < 1 Or (intStartRow > MAX_ROWS) Or (intStartCol > 256) Then
+        If intStartRow < 1 Or intStartCol < 1 Or (intStartRow > MAX_ROWS) Or (intStartCol > MAX_COLS) Then
             ExcelToADORecordset = -3
             Exit Function
         End If

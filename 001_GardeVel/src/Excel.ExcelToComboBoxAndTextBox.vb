@@ -24,7 +24,7 @@ Partial Public Class Excel
         End If
         ' Only the starting cell is checked against the 65536 by 256 grid. A walk up or left past
         ' row or column 1 raises an error and returns -4.
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             ExcelToComboBox = -3
             Exit Function
         End If
@@ -91,7 +91,7 @@ SubError:
             ExcelToTextBox = -2
             Exit Function
         End If
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             ExcelToTextBox = -3
             Exit Function
         End If
@@ -184,7 +184,7 @@ SubError:
             ExcelToOneDArray = -2
             Exit Function
         End If
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             ExcelToOneDArray = -3
             Exit Function
         End If

@@ -131,7 +131,7 @@ Warning:
         If Err.Number <> 0 Then ExcelToLabel = -2 : Exit Function
 
         'Check the Current Cell is Valid
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then _
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then _
                                                     ExcelToLabel = -3 : Exit Function
 
         'Get TextBox Cell Value
@@ -204,7 +204,7 @@ Warning:
         If Err.Number <> 0 Then ExcelToListBox = -2 : Exit Function
 
         'Check the Current Cell is Valid
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then _
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then _
                                                     ExcelToListBox = -3 : Exit Function
 
         'Check for Valid Direction
@@ -364,7 +364,7 @@ Warning:
         End If
 
         'Check the Current Cell is Valid
-        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > 256 Then _
+        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > MAX_COLS Then _
                                                     ExcelToCollection = -4 : Exit Function
 
         'Loop through Excel Rows

@@ -101,7 +101,7 @@ ListViewToArrayCatch:
             Exit Function
         End If
         ' Check for valid row and column numbers
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             ExcelToListView = -3
             Exit Function
         End If

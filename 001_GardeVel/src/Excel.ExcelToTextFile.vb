@@ -26,7 +26,7 @@ Partial Public Class Excel
                 ExcelCellToText = -2
                 Exit Function
             ' Rows must be 1 to MAX_ROWS and columns 1 to 256.
-            Case intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256
+            Case intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS
                 ExcelCellToText = -3
                 Exit Function
         End Select
@@ -111,7 +111,7 @@ Partial Public Class Excel
         End If
         ' Only the start limits are checked. If the end row comes before the start row, no rows
         ' are written.
-        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > 256 Then
+        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > MAX_COLS Then
             FileClose(intFreeFile)
             ExcelToTextFile = -4
             Exit Function

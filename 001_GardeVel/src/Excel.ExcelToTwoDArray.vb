@@ -33,7 +33,7 @@ Partial Public Class Excel
             Exit Function
         End If
 
-        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > 256 Then
+        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > MAX_COLS Then
             ExcelToTwoDArray = -3 'Start row or start column was invalid
             Exit Function
         End If
@@ -205,7 +205,7 @@ L1:
             Exit Function
         End If
 
-        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > 256 Then
+        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > MAX_COLS Then
             ExcelToThreeDArray = -3 'Start row or start column was invalid
             Exit Function
         End If
@@ -282,7 +282,7 @@ L0:
             Exit Function
         End If
 
-        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > 256 Then
+        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > MAX_COLS Then
             ExcelToClipboardText = -3 'Start row or start column was invalid
             Exit Function
         End If
@@ -369,7 +369,7 @@ L0:
             Exit Function
         End If
 
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             ExcelCellCommentsToText = -3 'Start row or start column was invalid
             Exit Function
         End If

@@ -220,7 +220,7 @@ ForceValuesErr:
 		Dim intCount As Integer
 		Dim rng As Object
 
-		If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > 256 Then
+		If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > MAX_COLS Then
 			GetNextEmptyCell = ""
 			Exit Function
 		End If
@@ -236,7 +236,7 @@ ForceValuesErr:
 				End If
 			Next
 		Else
-			For intCount = intStartCol To 256
+			For intCount = intStartCol To MAX_COLS
 				rng = objWorksheet.Cells(intStartRow, intCount)
 				If CStr(rng.Value) = "" Then
 					GetNextEmptyCell = GetRange(intStartRow, intCount, 0, 0)
@@ -355,7 +355,7 @@ ForceValuesErr:
 			GetRowCol = -3
 		End If
 
-		If intStartCol < 1 Or intStartCol > 256 Then
+		If intStartCol < 1 Or intStartCol > MAX_COLS Then
 			intStartCol = 0
 			GetRowCol = -3
 		End If
@@ -385,7 +385,7 @@ ForceValuesErr:
 				GetRowCol = -3
 			End If
 
-			If intEndCol < 1 Or intEndCol > 256 Then
+			If intEndCol < 1 Or intEndCol > MAX_COLS Then
 				intEndCol = 0
 				GetRowCol = -3
 			End If
@@ -422,7 +422,7 @@ ForceValuesErr:
 		End If
 
 		'safe...even though there are only 256 cols allowed
-		If intC2 > 256 Then intC2 = -1
+		If intC2 > MAX_COLS Then intC2 = -1
 
 		GetCol = intC2
 
@@ -455,7 +455,7 @@ ForceValuesErr:
 
 		' Only the top-left cell is checked against the sheet limits; the row and column counts
 		' are not.
-		If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+		If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
 			RandomNumbers = -3
 			Exit Function
 		End If

@@ -26,7 +26,7 @@ Partial Public Class Excel
         End If
 
         'initial params
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             FileListBoxToExcel = -3
             Exit Function
         End If

@@ -234,7 +234,7 @@ Err_Undo:
         If Not IsExcelUp() Then Return -1 '25Jan12
         objWorkbook.Activate()
         If Err.Number <> 0 Then Return -2
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             Return -3
         End If
         ' A scroll value of 0 leaves that direction unscrolled. The upper bounds are one below the

@@ -57,7 +57,7 @@ Partial Public Class Excel
 
         ' The range check runs after activation, so a bad column still activates the workbook
         ' first, and -2 takes precedence over -3.
-        If intCol < 0 Or intCol > 256 Then
+        If intCol < 0 Or intCol > MAX_COLS Then
             GetColumnWidth = -3
             Exit Function
         End If
@@ -151,12 +151,12 @@ Partial Public Class Excel
             Exit Function
         End If
 
-        If intStartCol < 1 Or intStartCol > 256 Then
+        If intStartCol < 1 Or intStartCol > MAX_COLS Then
             GetRange = "#ERR - Invalid row/column."
             Exit Function
         End If
 
-        If intEndCol < 0 Or intEndCol > 256 Then
+        If intEndCol < 0 Or intEndCol > MAX_COLS Then
             GetRange = "#ERR - Invalid row/column."
             Exit Function
         End If
@@ -211,7 +211,7 @@ Partial Public Class Excel
             Exit Function
         End If
 
-        If intCol < 1 Or intCol > 256 Then
+        If intCol < 1 Or intCol > MAX_COLS Then
             GetRange2 = "ERR"
             Exit Function
         End If
@@ -472,7 +472,7 @@ errEH:
             Exit Function
         End If
 
-        If intCol < 0 Or intCol > 256 Then
+        If intCol < 0 Or intCol > MAX_COLS Then
             HideColumn = -3
             Exit Function
         End If
@@ -644,12 +644,12 @@ errEH:
             Exit Function
         End If
 
-        If (intStartCol < 1 Or intStartCol > 256) Then
+        If (intStartCol < 1 Or intStartCol > MAX_COLS) Then
             HighlightDuplicateRows = -3
             Exit Function
         End If
 
-        If (intEndCol < 1 Or intEndCol > 256) Then
+        If (intEndCol < 1 Or intEndCol > MAX_COLS) Then
             HighlightDuplicateRows = -3
             Exit Function
         End If

@@ -30,8 +30,8 @@ Partial Public Class Excel
         If intStartRow < 1 Or intStartRow > MAX_ROWS Then Return -3
         If intEndRow < 1 Or intEndRow > MAX_ROWS Then Return -3
 
-        If intStartCol < 1 Or intStartCol > 256 Then Return -3
-        If intEndCol < 1 Or intEndCol > 256 Then Return -3
+        If intStartCol < 1 Or intStartCol > MAX_COLS Then Return -3
+        If intEndCol < 1 Or intEndCol > MAX_COLS Then Return -3
 
         ' From here on, any runtime error returns -4. The earlier steps return -1, -2 or -3
         ' instead.
@@ -153,7 +153,7 @@ ErrHandler:
         If intStartRow < 1 Or intStartRow > MAX_ROWS Then Return -3
         If intEndRow < 1 Or intEndRow > MAX_ROWS Then Return -3
 
-        If intMaxCol < 1 Or intMaxCol > 256 Then Return -3
+        If intMaxCol < 1 Or intMaxCol > MAX_COLS Then Return -3
 
         On Error GoTo ErrHandler
         ' The first cell seeds the maximum. Because the test is strictly greater, a tie keeps the
@@ -196,8 +196,8 @@ ErrHandler:
 
         If intMaxRow < 1 Or intMaxRow > MAX_ROWS Then Return -3
 
-        If intStartCol < 1 Or intStartCol > 256 Then Return -3
-        If intEndCol < 1 Or intEndCol > 256 Then Return -3
+        If intStartCol < 1 Or intStartCol > MAX_COLS Then Return -3
+        If intEndCol < 1 Or intEndCol > MAX_COLS Then Return -3
 
         On Error GoTo ErrHandler
         ' A tie keeps the leftmost column. If intEndCol is below intStartCol, the start cell is

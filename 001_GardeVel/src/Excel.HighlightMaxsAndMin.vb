@@ -32,11 +32,11 @@ Partial Public Class Excel
             HighlightMaxs = -3
             Exit Function
         End If
-        If intGroupCol < 1 Or intGroupCol > 256 Then
+        If intGroupCol < 1 Or intGroupCol > MAX_COLS Then
             HighlightMaxs = -3
             Exit Function
         End If
-        If intMaxCol < 1 Or intMaxCol > 256 Then
+        If intMaxCol < 1 Or intMaxCol > MAX_COLS Then
             HighlightMaxs = -3
             Exit Function
         End If
@@ -121,7 +121,7 @@ Err_HighlightMaxs:
             HighlightMinInCol = -3
             Exit Function
         End If
-        If intMinCol < 1 Or intMinCol > 256 Then
+        If intMinCol < 1 Or intMinCol > MAX_COLS Then
             HighlightMinInCol = -3
             Exit Function
         End If
@@ -170,11 +170,11 @@ Err_HighlightMinInCol:
             HighlightMinInRow = -3
             Exit Function
         End If
-        If intStartCol < 1 Or intStartCol > 256 Then
+        If intStartCol < 1 Or intStartCol > MAX_COLS Then
             HighlightMinInRow = -3
             Exit Function
         End If
-        If intEndCol < 1 Or intEndCol > 256 Then
+        If intEndCol < 1 Or intEndCol > MAX_COLS Then
             HighlightMinInRow = -3
             Exit Function
         End If

@@ -20,8 +20,8 @@ Partial Public Class Excel
         If Err.Number Then Return -2
 
         If intStartRow < 1 Or intStartRow > MAX_ROWS Then Return -3
-        If intGroupCol < 1 Or intGroupCol > 256 Then Return -3
-        If intMinCol < 1 Or intMinCol > 256 Then Return -3
+        If intGroupCol < 1 Or intGroupCol > MAX_COLS Then Return -3
+        If intMinCol < 1 Or intMinCol > MAX_COLS Then Return -3
 
         ' From here, a cell that cannot convert to Double jumps to -4.
         On Error GoTo nowincol

@@ -41,7 +41,7 @@ Partial Public Class Excel
 			InsertAverages = -3
 			Exit Function
 		End If
-		If intCol < 1 Or intCol > 256 Then
+		If intCol < 1 Or intCol > MAX_COLS Then
 			InsertAverages = -3
 			Exit Function
 		End If

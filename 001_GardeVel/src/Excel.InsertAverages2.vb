@@ -53,11 +53,11 @@ Partial Public Class Excel
             'One of the variables is out of bounds
             InsertAverages2 = -3
             Exit Function
-        ElseIf CType(intGroupCol, Integer) < 1 Or CType(intGroupCol, Integer) > 256 Then
+        ElseIf CType(intGroupCol, Integer) < 1 Or CType(intGroupCol, Integer) > MAX_COLS Then
             'One of the variables is out of bounds
             InsertAverages2 = -3
             Exit Function
-        ElseIf CType(intAvgCol, Integer) < 1 Or CType(intAvgCol, Integer) > 256 Then
+        ElseIf CType(intAvgCol, Integer) < 1 Or CType(intAvgCol, Integer) > MAX_COLS Then
             'One of the variables is out of bounds
             InsertAverages2 = -3
             Exit Function
@@ -243,7 +243,7 @@ ERRLINE:
         End If
 
         'Check the bounds of the variables
-        If CType(intCol, Integer) < 1 Or CType(intCol, Integer) > 256 Then
+        If CType(intCol, Integer) < 1 Or CType(intCol, Integer) > MAX_COLS Then
             'One of the variables is out of bounds
             InsertColumn = -3
             Exit Function

@@ -36,7 +36,7 @@ Partial Public Class Excel
             Exit Function
         End If
 
-        If intCol < 1 Or intCol > 256 Then
+        If intCol < 1 Or intCol > MAX_COLS Then
             InsertCounts = -3
             Exit Function
         End If
@@ -177,12 +177,12 @@ CountsError:
             Exit Function
         End If
 
-        If intGroupCol < 1 Or intGroupCol > 256 Then
+        If intGroupCol < 1 Or intGroupCol > MAX_COLS Then
             InsertCounts2 = -3
             Exit Function
         End If
 
-        If intCountCol < 1 Or intCountCol > 256 Then
+        If intCountCol < 1 Or intCountCol > MAX_COLS Then
             InsertCounts2 = -3
             Exit Function
         End If

@@ -90,7 +90,7 @@ err_Renamed:
 		End If
 
 		' 65536 rows and 256 columns are the limits of the older Excel sheet format.
-		If intCol < 1 Or intCol > 256 Then ' allow for 256 cols
+		If intCol < 1 Or intCol > MAX_COLS Then ' allow for 256 cols
 			InsertMaxs = -3
 			Exit Function
 		End If

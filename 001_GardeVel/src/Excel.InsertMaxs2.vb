@@ -55,11 +55,11 @@ Partial Public Class Excel
             InsertMaxs2 = -3
             Exit Function
         End If
-        If intGroupCol < 1 Or intGroupCol > 256 Then
+        If intGroupCol < 1 Or intGroupCol > MAX_COLS Then
             InsertMaxs2 = -3
             Exit Function
         End If
-        If intMaxCol < 1 Or intMaxCol > 256 Then
+        If intMaxCol < 1 Or intMaxCol > MAX_COLS Then
             InsertMaxs2 = -3
             Exit Function
         End If

@@ -72,7 +72,7 @@ Partial Public Class Excel
             Exit Function
         End If
 
-        If intCol < 1 Or intCol > 256 Then
+        If intCol < 1 Or intCol > MAX_COLS Then
             InsertMins = -3
             Exit Function
         End If

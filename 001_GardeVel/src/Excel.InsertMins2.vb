@@ -51,13 +51,13 @@ Partial Public Class Excel
 		End If
 		
 		'Check for invalid Group column input:
-		If intGroupCol < 1 Or intGroupCol > 256 Then
+		If intGroupCol < 1 Or intGroupCol > MAX_COLS Then
 			InsertMins2 = -3
 			Exit Function
 		End If
 		
 		'Check for invalid MinCol column input:
-		If intMinCol < 1 Or intMinCol > 256 Then
+		If intMinCol < 1 Or intMinCol > MAX_COLS Then
 			InsertMins2 = -3
 			Exit Function
 		End If

@@ -52,7 +52,7 @@ Partial Public Class Excel
             InsertStandardDeviations = -3 ' invalid row
             Exit Function
         End If
-        If intCol < 1 Or intCol > 256 Then
+        If intCol < 1 Or intCol > MAX_COLS Then
             InsertStandardDeviations = -3 ' invalid column
             Exit Function
         End If
@@ -164,11 +164,11 @@ ERR_InsertStandardDeviations:
             InsertStandardDeviations2 = -3 ' invalid row
             Exit Function
         End If
-        If intGroupCol < 1 Or intGroupCol > 256 Then
+        If intGroupCol < 1 Or intGroupCol > MAX_COLS Then
             InsertStandardDeviations2 = -3 ' invalid column
             Exit Function
         End If
-        If intStdDevCol < 1 Or intStdDevCol > 256 Then
+        If intStdDevCol < 1 Or intStdDevCol > MAX_COLS Then
             InsertStandardDeviations2 = -3 ' invalid column
             Exit Function
         End If

@@ -66,7 +66,7 @@ Partial Public Class Excel
         If intStartRow < 1 Or intStartRow > MAX_ROWS Then InsertSums = -3 : Exit Function
         If intEndRow < 1 Or intEndRow > MAX_ROWS Then InsertSums = -3 : Exit Function
         ' Only columns 1 to 256 are accepted.
-        If intCol < 1 Or intCol > 256 Then InsertSums = -3 : Exit Function
+        If intCol < 1 Or intCol > MAX_COLS Then InsertSums = -3 : Exit Function
 
         ' From here on, any error jumps to FailOpen and returns -4 instead of resuming.
         On Error GoTo FailOpen

@@ -59,11 +59,11 @@ Partial Public Class Excel
             InsertSums2 = EXCEL_INVALID_INPUT
             Exit Function
         End If
-        If intGroupCol < 1 Or intGroupCol > 256 Then
+        If intGroupCol < 1 Or intGroupCol > MAX_COLS Then
             InsertSums2 = EXCEL_INVALID_INPUT
             Exit Function
         End If
-        If intSumCol < 1 Or intSumCol > 256 Then
+        If intSumCol < 1 Or intSumCol > MAX_COLS Then
             InsertSums2 = EXCEL_INVALID_INPUT
             Exit Function
         End If
@@ -197,7 +197,7 @@ InsertSums2Err:
 
         'Check coordinates
         If intRow < 1 Or intCol < 1 Or _
-            intRow > MAX_ROWS Or intCol > 256 Then
+            intRow > MAX_ROWS Or intCol > MAX_COLS Then
 
             IsEmptyCell = EXCEL_INVALID_INPUT
             Exit Function
@@ -241,7 +241,7 @@ InsertSums2Err:
 
         'Check coordinates
         If intStartRow < 1 Or intStartCol < 1 Or _
-            intStartRow > MAX_ROWS Or intStartCol > 256 Then
+            intStartRow > MAX_ROWS Or intStartCol > MAX_COLS Then
 
             IsEmptyRange = EXCEL_INVALID_INPUT
             Exit Function
@@ -351,7 +351,7 @@ ExcelToDataGridErr:
 
         'Check coordinates
         If intRow < 1 Or intCol < 1 Or _
-            intRow > MAX_ROWS Or intCol > 256 Then
+            intRow > MAX_ROWS Or intCol > MAX_COLS Then
 
             ActivateCell = EXCEL_INVALID_INPUT
             Exit Function

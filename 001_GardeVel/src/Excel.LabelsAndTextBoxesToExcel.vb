@@ -60,7 +60,7 @@ Partial Public Class Excel
 
         ' The start cell must lie within 1 to 65536 rows and 1 to 256 columns, the older worksheet
         ' grid; otherwise -3 is returned.
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then _
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then _
         SplitWindow = -3 : Exit Function
 
         ' Only the workbook's first window is split.
@@ -122,7 +122,7 @@ Partial Public Class Excel
             If Err.Number Then LabelToExcel = -2 : Exit Function
         End With
 
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then _
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then _
         LabelToExcel = -3 : Exit Function
 
         ' The label is late-bound, so any object exposing Text is accepted.
@@ -143,7 +143,7 @@ Partial Public Class Excel
             If Err.Number Then LinkLabelToExcel = -2 : Exit Function
         End With
 
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then _
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then _
         LinkLabelToExcel = -3 : Exit Function
 
         objWorksheet.Cells(intRow, intCol).Value = lbl.Text
@@ -167,7 +167,7 @@ Partial Public Class Excel
             If Err.Number Then TextBoxToExcel = -2 : Exit Function
         End With
 
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then _
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then _
         TextBoxToExcel = -3 : Exit Function
 
         ' Direction values outside 0 to 3 fall back to writing downward.
@@ -256,7 +256,7 @@ WriteByIO:
             If Err.Number Then MultiLineTextToExcel = -2 : Exit Function
         End With
 
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then _
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then _
         MultiLineTextToExcel = -3 : Exit Function
 
         If intDirection < 0 Or intDirection > 3 Then intDirection = DirectionType.xloDown

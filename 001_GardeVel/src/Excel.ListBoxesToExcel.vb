@@ -50,7 +50,7 @@ Partial Public Class Excel
         If Err.Number <> 0 Then Return -2
         ' Only the starting cell is checked, against the .xls sheet limits of 65536 rows and 256
         ' columns.
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then Return -3
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then Return -3
         ' An out-of-range direction falls back to going down instead of failing.
         If intDirection < 0 Or intDirection > 3 Then intDirection = DirectionType.xloDown
 
@@ -124,7 +124,7 @@ Partial Public Class Excel
 
         objWorkbook.Activate()
         If Err.Number <> 0 Then Return -2
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then Return -3
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then Return -3
         If intDirection < 0 Or intDirection > 3 Then intDirection = DirectionType.xloDown
 
         Dim intItem As Integer
@@ -250,7 +250,7 @@ Err_Handler:
 
         objWorkbook.Activate()
         If Err.Number <> 0 Then Return -2
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then Return -3
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then Return -3
         If intDirection < 0 Or intDirection > 3 Then intDirection = DirectionType.xloDown
 
         Dim intItem As Integer

@@ -26,7 +26,7 @@ Partial Public Class Excel
             Exit Function
         End If
         ' A start cell beyond 65536 rows or 256 columns is rejected with -3.
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             ListViewToExcel = -3
             Exit Function
         End If

@@ -19,7 +19,7 @@ Partial Public Class Excel
         objWorkbook.Activate()
         If Err.Number Then OneDArrayToExcel = -2 : Exit Function
 
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then OneDArrayToExcel = -3 : Exit Function
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then OneDArrayToExcel = -3 : Exit Function
         If intDisplay < 0 Or intDisplay > 1 Then intDisplay = DisplayType.xloNormal
 
 

@@ -308,7 +308,7 @@ Partial Public Class Excel
         ' Limits follow the Excel 97 grid of 65,536 rows by 256 columns. Out-of-range positions
         ' return -3 without writing.
         If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS _
-        Or intCol > 256 Then
+        Or intCol > MAX_COLS Then
             Return -3
         End If
 

@@ -152,7 +152,7 @@ ErrorHandler:
 
         ' Valid positions are rows 1 to MAX_ROWS and columns 1 to 256. Anything outside returns -3
         ' before any cell is written.
-        If (intRow < 1 Or intCol < 1) Or (intRow > MAX_ROWS) Or (intCol > 256) Then
+        If (intRow < 1 Or intCol < 1) Or (intRow > MAX_ROWS) Or (intCol > MAX_COLS) Then
             Return -3
         End If
 

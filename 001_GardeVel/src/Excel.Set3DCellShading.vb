@@ -65,12 +65,12 @@ Partial Public Class Excel
         ' Setup the line shading based on the intEdge parameter.  The "Highlight" color is used
         '   for the top and left borders, the "Shadow" color for the right and bottom borders.
         If intEdge <> EdgeType.xloRaised Then
-            ' Only the numeric value of WM_CLOSE is used here, as a border ColorIndex.
-            lngHighlight = WM_CLOSE
+            ' ColorIndex 16 is grey and 2 is white.
+            lngHighlight = 16
             lngShadow = 2
         Else
             lngHighlight = 2
-            lngShadow = WM_CLOSE
+            lngShadow = 16
         End If
 
         ' Loop through the cells in the specified range.

@@ -196,7 +196,7 @@ Partial Public Class Excel
         End If
         ' Only the range 0 to 256 is screened here. Any index Excel itself refuses is reported as
         ' -4 after the call.
-        If intCol < 0 Or intCol > 256 Then
+        If intCol < 0 Or intCol > MAX_COLS Then
             'ERROR: Invalid column ID passed
             SetColumnPageBreak = -3
             Exit Function
@@ -238,7 +238,7 @@ Partial Public Class Excel
         End If
         ' Only the column index is screened here. The width is passed through unchecked, and a
         ' width Excel refuses is reported as -4.
-        If intCol < 0 Or intCol > 256 Then
+        If intCol < 0 Or intCol > MAX_COLS Then
             'ERROR: Invalid column ID passed
             SetColumnWidth = -3
             Exit Function

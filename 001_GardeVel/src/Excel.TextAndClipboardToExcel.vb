@@ -146,7 +146,7 @@ ExitFunction:
         End If
 
         'Make sure row and col are valid.
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             Return -3
         End If
 
@@ -242,7 +242,7 @@ losethecash:
         End If
 
         'Make sure row and col are valid.
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             Return -3
         End If
 

@@ -32,7 +32,7 @@ Partial Public Class Excel
         End If
 
         'Check the given row and column values
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then 'Xls97
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then 'Xls97
             TwoDArrayToExcel = -3
             Exit Function
         End If
@@ -138,7 +138,7 @@ ErrorHandler:
 
 
         'Check the given row and column values
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then 'Xls97
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then 'Xls97
             ThreeDArrayToExcel = -3
             Exit Function
         End If

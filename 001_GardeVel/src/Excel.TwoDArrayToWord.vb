@@ -141,7 +141,7 @@ ErrHandler:
 		' Activate runs under Resume Next so that a failure shows up in Err and returns -2.
 		objWorkbook.Activate()
 		If Err.Number Then ExcelToTreeView = -2 : Exit Function
-		If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > 256 Then ExcelToTreeView = -3 : Exit Function
+		If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > MAX_COLS Then ExcelToTreeView = -3 : Exit Function
 
 		On Error GoTo ErrHandler
 

@@ -134,7 +134,7 @@ Partial Public Class Excel
 
 		' 256 is the column count of a 97-2003 format sheet. Values above it return -3 without
 		' touching Excel.
-		If intCol < 0 Or intCol > 256 Then
+		If intCol < 0 Or intCol > MAX_COLS Then
 			UnhideColumn = -3			' Column number out of range
 			Exit Function
 		End If

@@ -36,7 +36,7 @@ Partial Public Class Excel
         End If
 
         ' Rows are limited to 1..MAX_ROWS and columns to 1..256.
-        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > 256 Then
+        If intStartRow < 1 Or intStartCol < 1 Or intStartRow > MAX_ROWS Or intStartCol > MAX_COLS Then
             ExcelToADODatabaseTable = -3
             Exit Function
         End If
@@ -412,7 +412,7 @@ ErrComp:
             XMLFileToExcel = -2 : Exit Function
         End If
 
-        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > 256 Then
+        If intRow < 1 Or intCol < 1 Or intRow > MAX_ROWS Or intCol > MAX_COLS Then
             XMLFileToExcel = -3 : Exit Function
         End If
 
