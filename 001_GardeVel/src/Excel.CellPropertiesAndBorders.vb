@@ -35,7 +35,7 @@ Partial Public Class Excel
             ' Return codes: -1 means Excel is not up, -2 means the workbook could not be
             ' activated, -3 means the array variable has the wrong type, -4 means a property read
             ' failed.
-            GetCellProperties = CType(-1, Short)
+            GetCellProperties = -1
             Exit Function
         End If
 
@@ -43,7 +43,7 @@ Partial Public Class Excel
         objWorkbook.Activate()
 
         If Err.Number <> 0 Then
-            GetCellProperties = CType(-2, Short)
+            GetCellProperties = -2
             Exit Function
         End If
 
@@ -54,7 +54,7 @@ Partial Public Class Excel
 
         ' CHECK THE TYPE OF THE PASSED ARRAY VARIABLE -------------------------------
         If VarType(objArray).ToString <> "Object" Then
-            GetCellProperties = CType(-3, Short)
+            GetCellProperties = -3
             Exit Function
         End If
 
@@ -89,11 +89,11 @@ Partial Public Class Excel
         objArray(8, 1) = objWorksheet.Range(strRange).NumberFormat()
 
         ' Returns 1 only after all nine reads have succeeded.
-        GetCellProperties = CType(1, Short)
+        GetCellProperties = 1
         Exit Function
 
 ErrorHandler:
-        GetCellProperties = CType(-4, Short)
+        GetCellProperties = -4
         Exit Function
 
     End Function
@@ -202,7 +202,7 @@ ErrorHandler:
         GC.Collect()
         GC.WaitForPendingFinalizers()
 
-        CreateWorkbook = CType(1, Short)
+        CreateWorkbook = 1
         Exit Function
 
         ' HANDLE ERRORS --------------------------------------------------------------
@@ -229,7 +229,7 @@ ErrorHandler:
         GC.Collect()
         GC.WaitForPendingFinalizers()
 
-        CreateWorkbook = CType(-1, Short)
+        CreateWorkbook = -1
         Exit Function
 
     End Function
@@ -244,7 +244,7 @@ ErrorHandler:
 
         ' MAKE SURE EXCEL IS UP 
         If (IsExcelUp() = False) Then
-            SaveWorkbook = CType(-1, Short)
+            SaveWorkbook = -1
             Exit Function
         End If
 
@@ -252,7 +252,7 @@ ErrorHandler:
         objWorkbook.Activate()
 
         If Err.Number <> 0 Then
-            SaveWorkbook = CType(-2, Short)
+            SaveWorkbook = -2
             Exit Function
         End If
 
@@ -273,11 +273,11 @@ ErrorHandler:
         ' This check covers SaveAs, Save and the refresh of the references, because errors are
         ' only suppressed until here.
         If Err.Number <> 0 Then  ' ASSUME ERROR IS A SAVE ERROR 
-            SaveWorkbook = CType(-3, Short)
+            SaveWorkbook = -3
             Exit Function
         End If
 
-        SaveWorkbook = CType(1, Short)
+        SaveWorkbook = 1
         Exit Function
 
     End Function
@@ -296,7 +296,7 @@ ErrorHandler:
 
         ' MAKE SURE EXCEL IS UP 
         If IsExcelUp() = False Then
-            SetBackgroundPicture = CType(-1, Short)
+            SetBackgroundPicture = -1
             Exit Function
         End If
 
@@ -304,7 +304,7 @@ ErrorHandler:
         objWorkbook.Activate()
 
         If Err.Number <> 0 Then
-            SetBackgroundPicture = CType(-2, Short)
+            SetBackgroundPicture = -2
             Exit Function
         End If
 
@@ -313,11 +313,11 @@ ErrorHandler:
         ' Errors are no longer suppressed here, so a missing or unreadable image file returns -3.
         objWorksheet.SetBackgroundPicture(strFile)
 
-        SetBackgroundPicture = CType(1, Short)
+        SetBackgroundPicture = 1
         Exit Function
 
 ErrorHandler:
-        SetBackgroundPicture = CType(-3, Short)
+        SetBackgroundPicture = -3
         Exit Function
 
     End Function
@@ -333,7 +333,7 @@ ErrorHandler:
 
         'MAKE SURE EXCEL IS UP
         If (IsExcelUp() = False) Then
-            SetBlackAndWhite = CType(-1, Short)
+            SetBlackAndWhite = -1
             Exit Function
         End If
 
@@ -341,7 +341,7 @@ ErrorHandler:
         objWorkbook.Activate()
 
         If (Err.Number <> 0) Then
-            SetBlackAndWhite = CType(-2, Short)
+            SetBlackAndWhite = -2
             Exit Function
         End If
 
@@ -351,11 +351,11 @@ ErrorHandler:
         ' Assigning the property is the only step that can fail here, so -3 means the page setup
         ' rejected the value.
         If Err.Number <> 0 Then
-            SetBlackAndWhite = CType(-3, Short)
+            SetBlackAndWhite = -3
             Exit Function
         End If
 
-        SetBlackAndWhite = CType(1, Short)
+        SetBlackAndWhite = 1
     End Function
 
     ''' <summary>
@@ -380,7 +380,7 @@ ErrorHandler:
 
         ' MAKE SURE EXCEL IS UP 
         If IsExcelUp() = False Then
-            SetBorder = CType(-1, Short)
+            SetBorder = -1
             Exit Function
         End If
 
@@ -388,7 +388,7 @@ ErrorHandler:
         objWorkbook.Activate()
 
         If Err.Number <> 0 Then
-            SetBorder = CType(-2, Short)
+            SetBorder = -2
             Exit Function
         End If
 
@@ -411,11 +411,11 @@ ErrorHandler:
 
         ' HANDLE ERRORS --------------------------------------------------------------
         If Err.Number Then  ' ASSUME ERROR IS A SYNTAX ERROR 
-            SetBorder = CType(-3, Short)
+            SetBorder = -3
             Exit Function
         End If
 
-        SetBorder = CType(1, Short)
+        SetBorder = 1
     End Function
 
     ''' <summary>
@@ -427,7 +427,7 @@ ErrorHandler:
 
         ' MAKE SURE EXCEL IS UP 
         If (IsExcelUp() = False) Then
-            SetBorders = CType(-1, Short)
+            SetBorders = -1
             Exit Function
         End If
 
@@ -435,7 +435,7 @@ ErrorHandler:
         objWorkbook.Activate()
 
         If Err.Number <> 0 Then
-            SetBorders = CType(-2, Short)
+            SetBorders = -2
             Exit Function
         End If
 
@@ -448,11 +448,11 @@ ErrorHandler:
 
         ' HANDLE ERRORS --------------------------------------------------------------
         If Err.Number Then  ' ASSUME ERROR IS A SYNTAX ERROR 
-            SetBorders = CType(-3, Short)
+            SetBorders = -3
             Exit Function
         End If
 
-        SetBorders = CType(1, Short)
+        SetBorders = 1
     End Function
 
 

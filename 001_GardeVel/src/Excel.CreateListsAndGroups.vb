@@ -71,7 +71,7 @@ Partial Public Class Excel
         End With
         ' Short overflows past 32767 rows; that error goes to ErrHandler, so the caller gets -4
         ' rather than a count.
-        Return CType(intRow - 5, Short)
+        Return intRow - 5
 ErrHandler:
         Return -4
     End Function

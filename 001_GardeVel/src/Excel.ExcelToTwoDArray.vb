@@ -66,12 +66,12 @@ Partial Public Class Excel
             For ColLoop = intStartCol To intEndCol
                 ' Value gives the raw cell content and Text gives what the cell displays.
                 If blnCellValue Then
-                    If Len(Trim(CType(objWorksheet.Cells(RowLoop, ColLoop), Object).Value)) Then
+                    If Len(Trim(objWorksheet.Cells(RowLoop, ColLoop).Value)) Then
                         blnIsEmpty = False
                         Exit For
                     End If
                 Else
-                    If Len(Trim(CType(objWorksheet.Cells(RowLoop, ColLoop), Object).Text)) Then
+                    If Len(Trim(objWorksheet.Cells(RowLoop, ColLoop).Text)) Then
                         blnIsEmpty = False
                         Exit For
                     End If
@@ -120,15 +120,15 @@ Partial Public Class Excel
 
                     If blnStopAtEmptyRow Or blnIgnoreEmptyRow Then
                         If blnCellValue Then
-                            strArray(RowCount, ColCount) = CType(objWorksheet.Cells(RowLoop, ColLoop), Object).Value
+                            strArray(RowCount, ColCount) = objWorksheet.Cells(RowLoop, ColLoop).Value
                         Else
-                            strArray(RowCount, ColCount) = CType(objWorksheet.Cells(RowLoop, ColLoop), Object).Text
+                            strArray(RowCount, ColCount) = objWorksheet.Cells(RowLoop, ColLoop).Text
                         End If
                     Else
                         If blnCellValue Then
-                            objArray(RowCount, ColCount) = CType(objWorksheet.Cells(RowLoop, ColLoop), Object).Value
+                            objArray(RowCount, ColCount) = objWorksheet.Cells(RowLoop, ColLoop).Value
                         Else
-                            objArray(RowCount, ColCount) = CType(objWorksheet.Cells(RowLoop, ColLoop), Object).Text
+                            objArray(RowCount, ColCount) = objWorksheet.Cells(RowLoop, ColLoop).Text
                         End If
                     End If
 
@@ -229,18 +229,18 @@ L1:
 
         ' Sheets are read in workbook order from this index. With the current sheet at index 2 and
         ' intSheets 3, sheets 2, 3 and 4 are read.
-        intIndex = CType(objWorksheet, Object).index
+        intIndex = objWorksheet.index
 
         For intSheetLoop = 0 To intSheets - 1
-            With CType(objWorkbook.Worksheets(intIndex), Object)
+            With objWorkbook.Worksheets(intIndex)
                 ArrayY = 0
                 For RowLoop = intStartRow To intEndRow
                     ArrayZ = 0
                     For ColLoop = intStartCol To intEndCol
                         If blnCellValue Then
-                            objArray(ArrayY, ArrayZ, intSheetLoop) = CType(.Cells(RowLoop, ColLoop), Object).Value
+                            objArray(ArrayY, ArrayZ, intSheetLoop) = .Cells(RowLoop, ColLoop).Value
                         Else
-                            objArray(ArrayY, ArrayZ, intSheetLoop) = CType(.Cells(RowLoop, ColLoop), Object).Text
+                            objArray(ArrayY, ArrayZ, intSheetLoop) = .Cells(RowLoop, ColLoop).Text
                         End If
                         ArrayZ = ArrayZ + 1
                     Next
@@ -298,12 +298,12 @@ L0:
             blnIsEmpty = True
             For ColLoop = intStartCol To intEndCol
                 If blnCellValue Then
-                    If Len(Trim(CType(objWorksheet.Cells(RowLoop, ColLoop), Object).Value)) Then
+                    If Len(Trim(objWorksheet.Cells(RowLoop, ColLoop).Value)) Then
                         blnIsEmpty = False
                         Exit For
                     End If
                 Else
-                    If Len(Trim(CType(objWorksheet.Cells(RowLoop, ColLoop), Object).Text)) Then
+                    If Len(Trim(objWorksheet.Cells(RowLoop, ColLoop).Text)) Then
                         blnIsEmpty = False
                         Exit For
                     End If
@@ -318,9 +318,9 @@ L0:
             Else
                 For ColLoop = intStartCol To intEndCol
                     If blnCellValue Then
-                        strCellText = Trim(CType(objWorksheet.Cells(RowLoop, ColLoop), Object).Value)
+                        strCellText = Trim(objWorksheet.Cells(RowLoop, ColLoop).Value)
                     Else
-                        strCellText = Trim(CType(objWorksheet.Cells(RowLoop, ColLoop), Object).Text)
+                        strCellText = Trim(objWorksheet.Cells(RowLoop, ColLoop).Text)
                     End If
 
                     ' Blank cells add neither text nor a delimiter. With a comma, cells "a", "",
@@ -340,7 +340,7 @@ L0:
             Dim dataSourceAsDataObject As New DataObject()
 
             ' Put text on the clipboard.
-            dataSourceAsDataObject.SetData(DataFormats.Text, CType(strText, Object))
+            dataSourceAsDataObject.SetData(DataFormats.Text, strText)
             SetDataObject(dataSourceAsDataObject)
 
         End If
@@ -376,8 +376,8 @@ L0:
 
         ' When the cell has no comment, reading its text raises an error. strText is then left
         ' unchanged and the check below returns -4.
-        objComment = CType(objWorksheet.Cells(intRow, intCol), Object).Comment
-        strText = CType(objComment, Object).Text
+        objComment = objWorksheet.Cells(intRow, intCol).Comment
+        strText = objComment.Text
 
         If Err.Number <> 0 Then
             ExcelCellCommentsToText = -4

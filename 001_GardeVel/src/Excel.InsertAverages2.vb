@@ -49,15 +49,15 @@ Partial Public Class Excel
         End If
 
         'Check the bounds of the variables
-        If CType(intStartRow, Integer) < 1 Or CType(intStartRow, Integer) > MAX_ROWS Then
+        If intStartRow < 1 Or intStartRow > MAX_ROWS Then
             'One of the variables is out of bounds
             InsertAverages2 = -3
             Exit Function
-        ElseIf CType(intGroupCol, Integer) < 1 Or CType(intGroupCol, Integer) > MAX_COLS Then
+        ElseIf intGroupCol < 1 Or intGroupCol > MAX_COLS Then
             'One of the variables is out of bounds
             InsertAverages2 = -3
             Exit Function
-        ElseIf CType(intAvgCol, Integer) < 1 Or CType(intAvgCol, Integer) > MAX_COLS Then
+        ElseIf intAvgCol < 1 Or intAvgCol > MAX_COLS Then
             'One of the variables is out of bounds
             InsertAverages2 = -3
             Exit Function
@@ -243,7 +243,7 @@ ERRLINE:
         End If
 
         'Check the bounds of the variables
-        If CType(intCol, Integer) < 1 Or CType(intCol, Integer) > MAX_COLS Then
+        If intCol < 1 Or intCol > MAX_COLS Then
             'One of the variables is out of bounds
             InsertColumn = -3
             Exit Function

@@ -106,7 +106,7 @@ Partial Public Class Excel
 					' The array grows by one entry for each filled cell, so it always ends at
 					' index intCount.
 					ReDim Preserve objCells(intCount)
-					objCells(intCount) = GetRange(intRow - 1, CType(intMinCol + intOffset, ColType), 0, 0)
+					objCells(intCount) = GetRange(intRow - 1, intMinCol + intOffset, 0, 0)
 					intCount = intCount + 1
 				End If
 				Exit For
@@ -135,7 +135,7 @@ Partial Public Class Excel
 
 				If (blnReturnAddresses) Then
 					ReDim Preserve objCells(intCount)
-					objCells(intCount) = GetRange(intRow - 1, CType(intMinCol + intOffset, ColType), 0, 0)
+					objCells(intCount) = GetRange(intRow - 1, intMinCol + intOffset, 0, 0)
 					intCount = intCount + 1
 				End If
 
@@ -171,7 +171,7 @@ Partial Public Class Excel
 			' Add the total to the cell array
 			If (blnReturnAddresses) Then
 				ReDim Preserve objCells(intCount)
-				objCells(intCount) = GetRange(intRow, CType(intMinCol + intOffset, ColType), 0, 0)
+				objCells(intCount) = GetRange(intRow, intMinCol + intOffset, 0, 0)
 			End If
 		End If
 

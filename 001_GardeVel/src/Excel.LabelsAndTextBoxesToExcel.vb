@@ -311,7 +311,7 @@ WriteByIO:
 
         ' VarType is Object only for an Object variable holding Nothing or a plain object, so a
         ' caller passing an already filled array gets -1 and it is left untouched.
-        If CType(VarType(objArray), VariantType).ToString <> "Object" Then _
+        If VarType(objArray).ToString <> "Object" Then _
         MultiLineTextToOneDArray = -1 : Exit Function
 
         Dim sbBuffer As New System.Text.StringBuilder

@@ -90,7 +90,7 @@ Partial Public Class Excel
 
             With objWorksheet
                 .Range(.Cells(intRow, intCol), _
-                             .Cells(intRow, CType(intCol, Integer) + UBound(objArray))).Value = arrData
+                             .Cells(intRow, intCol + UBound(objArray))).Value = arrData
             End With
 
         End If
