@@ -66,23 +66,23 @@ Public Class frmTreeView
 
         ReDim Preserve myNodes(1)
         myNodes(1) = New TreeNode("Fruit")
-        myNodes(0).Nodes.Add((myNodes(1)))
+        myNodes(0).Nodes.Add(myNodes(1))
 
         ReDim Preserve myNodes(2)
         myNodes(2) = New TreeNode("Apple")
-        myNodes(1).Nodes.Add((myNodes(2)))
+        myNodes(1).Nodes.Add(myNodes(2))
 
         myNodes(2) = New TreeNode("Banana")
-        myNodes(1).Nodes.Add((myNodes(2)))
+        myNodes(1).Nodes.Add(myNodes(2))
         ' Replacing slot 1 moves the following items under Vegetables.
         myNodes(1) = New TreeNode("Vegetables")
-        myNodes(0).Nodes.Add((myNodes(1)))
+        myNodes(0).Nodes.Add(myNodes(1))
 
         myNodes(2) = New TreeNode("Green Beans")
-        myNodes(1).Nodes.Add((myNodes(2)))
+        myNodes(1).Nodes.Add(myNodes(2))
 
         myNodes(2) = New TreeNode("Peas")
-        myNodes(1).Nodes.Add((myNodes(2)))
+        myNodes(1).Nodes.Add(myNodes(2))
 
         TreeView1.EndUpdate()
         TreeView1.ExpandAll()
