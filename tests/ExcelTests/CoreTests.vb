@@ -1,6 +1,6 @@
 Imports GardeVel.Excel
 
-''' <summary>Issue 3: the Excel session, workbooks, worksheets, protection and cells through the library.</summary>
+''' <summary>The Excel session, workbooks, worksheets, protection and cells through the library.</summary>
 Public Class CoreTests
 
     Private Shared Function SheetList() As String
